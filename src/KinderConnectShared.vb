@@ -29,7 +29,7 @@ Friend NotInheritable Class KinderConnectShared
     End Enum
 
     Public Enum FrmRegionsSchoolsMode
-        ChooseSchool = 0
+        ChooseSchools = 0
         ConfigureSchools = 1
     End Enum
 
@@ -127,7 +127,7 @@ Friend NotInheritable Class KinderConnectShared
         End If
 
         _outputTextBox.SelectionFont = newFont
-        _outputTextBox.SelectionColor = Color.FromArgb(CInt(color))
+        _outputTextBox.SelectionColor = System.Drawing.Color.FromArgb(CInt(color))
         _outputTextBox.SelectionStart = _outputTextBox.Text.Length
         _outputTextBox.ScrollToCaret()
     End Sub

@@ -112,43 +112,43 @@ Friend Shared Sub GetKinderConnectPassword()
 	If kinderConnectPasswordDictionary IsNot Nothing AndAlso kinderConnectPasswordDictionary.Count = 1 Then
 		Dim passwordRecord As ExtrasDataRedord = kinderConnectPasswordDictionary("-1")
 		KinderConnectPassword.PK = passwordRecord.ExtrasDataId_Pk
-		KinderConnectPassword.dq = passwordRecord.Data1
-		KinderConnectPassword.AsLoadedPassword = KinderConnectPassword.dq
+		KinderConnectPassword.PasswordValue = passwordRecord.Data1
+		KinderConnectPassword.AsLoadedPassword = KinderConnectPassword.PasswordValue
 	End If
 End Sub
 Friend Shared Sub SaveKinderConnectPassword()
 	Try
 		Dim recordChange As Boolean
 		' Nothing is written unless the password differs from the value loaded.
-		If KinderConnectPassword.dq <> KinderConnectPassword.AsLoadedPassword Then recordChange = True
+		If KinderConnectPassword.PasswordValue <> KinderConnectPassword.AsLoadedPassword Then recordChange = True
 
 		If recordChange = True Then
 
 			Using DAL As New SqlDataAccessLayer
 				DAL.CreateConnection(DatabaseHelper.GetConnectionString())
 				'Add password
-				If KinderConnectPassword.PK = -1 AndAlso KinderConnectPassword.dq <> String.Empty Then
+				If KinderConnectPassword.PK = -1 AndAlso KinderConnectPassword.PasswordValue <> String.Empty Then
 					DAL.Query = "G_ExtrasData_InsertRecord"
 					DAL.AddParameter("@ExtraID", 1)
 					DAL.AddParameter("@RecordType", RecType.RECTYPE_COMPANY_PASSWORD)
 					DAL.AddParameter("@SchoolID", -1) 'Not applicable
 					DAL.AddParameter("@KeyValue", -1) 'Not applicable
-					DAL.AddParameter("@Data1", KinderConnectPassword.dq)
+					DAL.AddParameter("@Data1", KinderConnectPassword.PasswordValue)
 					DAL.ExecuteNonQuery()
 					'Delete password
-				ElseIf KinderConnectPassword.PK <> -1 AndAlso KinderConnectPassword.dq = String.Empty AndAlso KinderConnectPassword.AsLoadedPassword <> String.Empty Then
+				ElseIf KinderConnectPassword.PK <> -1 AndAlso KinderConnectPassword.PasswordValue = String.Empty AndAlso KinderConnectPassword.AsLoadedPassword <> String.Empty Then
 					DAL.Query = "G_ExtrasData_DeleteRecord"
 					DAL.AddParameter("@ExtraDataID", KinderConnectPassword.PK)
 					DAL.ExecuteNonQuery()
 					'Update password
-				ElseIf KinderConnectPassword.PK <> -1 AndAlso KinderConnectPassword.dq <> KinderConnectPassword.AsLoadedPassword Then
+				ElseIf KinderConnectPassword.PK <> -1 AndAlso KinderConnectPassword.PasswordValue <> KinderConnectPassword.AsLoadedPassword Then
 					DAL.Query = "G_ExtrasData_UpdateRecord"
 					DAL.AddParameter("@ExtraDataID", KinderConnectPassword.PK)
 					DAL.AddParameter("@ExtraID", 1)
 					DAL.AddParameter("@RecordType", RecType.RECTYPE_COMPANY_PASSWORD)
 					DAL.AddParameter("@SchoolID", -1) 'Not applicable
 					DAL.AddParameter("@KeyValue", -1) 'Not applicable
-					DAL.AddParameter("@Data1", KinderConnectPassword.dq)
+					DAL.AddParameter("@Data1", KinderConnectPassword.PasswordValue)
 					DAL.ExecuteNonQuery()
 				End If
 			End Using

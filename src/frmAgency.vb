@@ -205,7 +205,7 @@ Friend NotInheritable Class frmAgency
 
     Private Async Sub frmAgency_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
-        If KinderConnectPassword Is Nothing OrElse String.IsNullOrEmpty(KinderConnectPassword.pw) Then
+        If KinderConnectPassword Is Nothing OrElse String.IsNullOrEmpty(KinderConnectPassword.PasswordValue) Then
             MessageBox.Show(Me, "The Kinder Connect Password needs to be set." & vbCrLf & vbCrLf &
                     "Use the ""Set School Provider IDs"" screen to set the password.", "Prior Configuration Required",
                     MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -258,7 +258,7 @@ Friend NotInheritable Class frmAgency
 
         _agencyList = New BindingList(Of KinderConnectAgency)
 
-        Dim r = Await WebServiceCalls.GetKinderConnectAgenciesListAsync(KinderConnectPassword.pw)
+        Dim r = Await WebServiceCalls.GetKinderConnectAgenciesListAsync(KinderConnectPassword.PasswordValue)
         If Not r Is Nothing Then
             Dim statCode = r.requestStatusID
             Dim statText = r.requestStatusText

@@ -69,7 +69,7 @@ Friend NotInheritable Class frmChild
     Private Sub frmChild_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         ' Check that the Kinder Connect password has been set in the registry and is available 
         ' (This should have been set using the setup form)
-        If (KinderConnectPassword Is Nothing) OrElse (String.IsNullOrEmpty(KinderConnectPassword.ObfuscatedString)) Then
+        If (KinderConnectPassword Is Nothing) OrElse (String.IsNullOrEmpty(KinderConnectPassword.PasswordValue)) Then
             MessageBox.Show(Me, "The Kinder Connect Password needs to be set." & vbCrLf & vbCrLf & _
                             "Use the ""Set School Provider IDs"" screen to set the password.", _
                             "Prior Configuration Required", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -260,7 +260,7 @@ Friend NotInheritable Class frmChild
         ' Lock current values so there is no risk they get changed while queued as a thread
         _tstAgencyID = _agencyId
         _tstProviderID = _providerId
-        _tstPassword = KinderConnectPassword.ObfuscatedString
+        _tstPassword = KinderConnectPassword.PasswordValue
         _tstFirstName = rw.PcFirst
         _tstLastName = rw.PcLast
         _tstMiddle = rw.PcMiddle

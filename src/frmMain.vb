@@ -175,7 +175,7 @@ Friend NotInheritable Class frmMain
 
     Private Sub btnSelectSchool_Click(sender As Object, e As EventArgs) Handles btnSelectSchool.Click
 
-        Using x As New frmRegionsSchools(FrmRegionsSchoolsMode.ChooseSchool)
+        Using x As New frmRegionsSchools(FrmRegionsSchoolsMode.ChooseSchools)
             x.ShowDialog(Me)
             If x.DialogResult = Windows.Forms.DialogResult.OK Then
                 lblCurrentlySelected.Text = String.Empty
@@ -297,7 +297,7 @@ Friend NotInheritable Class frmMain
             Return
         End If
 
-        Dim password = KinderConnectPassword.dq
+        Dim password = KinderConnectPassword.PasswordValue
 
         ' The KinderConnect password must be configured
         If String.IsNullOrEmpty(password) Then
@@ -567,7 +567,7 @@ Friend NotInheritable Class frmMain
         End If
 
         ' The KinderConnect password must be configured
-        If KinderConnectPassword Is Nothing OrElse String.IsNullOrEmpty(KinderConnectPassword.dq) Then
+        If KinderConnectPassword Is Nothing OrElse String.IsNullOrEmpty(KinderConnectPassword.PasswordValue) Then
             btnSelectSchool.Enabled = False
             Return
         End If

@@ -300,7 +300,7 @@ Friend NotInheritable Class frmRegionsSchools
             Me.Text = "Zalnevel School to KinderConnect ProviderID links"
         End If
         StoredProcedures.GetKinderConnectPassword()
-        Me.txtPassword.Text = KinderConnectShared.KinderConnectPassword.dq
+        Me.txtPassword.Text = KinderConnectShared.KinderConnectPassword.PasswordValue
 
     End Sub
 
@@ -312,7 +312,7 @@ Friend NotInheritable Class frmRegionsSchools
             ' The trimmed password is what gets stored, and the box shows it too. The school list
             ' is reloaded only after both saves.
             Me.txtPassword.Text = Me.txtPassword.Text.Trim
-            KinderConnectShared.KinderConnectPassword.dq = Me.txtPassword.Text
+            KinderConnectShared.KinderConnectPassword.PasswordValue = Me.txtPassword.Text
             StoredProcedures.SaveKinderConnectPassword()
             StoredProcedures.GetRegionsAndSchools(KinderConnectShared.ZalnevelUserInfoInstance.UserId)
         End If
