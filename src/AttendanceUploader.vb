@@ -151,7 +151,7 @@ Friend NotInheritable Class AttendanceUploader
                                     Dim name As String = IO.Path.GetTempPath & "KenderConnectXML.txt"
                                     Dim fs As New FileStream(name, FileMode.Create)
                                     Dim sb As New StreamWriter(fs)
-                                    sb.Write(attendanceData)
+                                    sb.Write(New JavaScriptSerializer().Serialize(attendanceData))
                                     sb.Close()
                                     fs.Close()
                                 End If
