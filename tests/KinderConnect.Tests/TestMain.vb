@@ -23,10 +23,13 @@ Public Module TestMain
                     Console.WriteLine("FAIL " & i.TestDisplayName & ": " & i.ExceptionMessage & Environment.NewLine & i.ExceptionStackTrace)
                 End Sub
             runner.OnExecutionComplete = Sub(i) _finished.Set()
+            Dim only = Environment.GetEnvironmentVariable("KC_TEST")
+            If Not String.IsNullOrEmpty(only) Then runner.TestCaseFilter = Function(t) t.DisplayName.Contains(only)
             runner.Start(parallel:=False)
             _finished.WaitOne()
             While runner.Status <> AssemblyRunnerStatus.Idle : Thread.Sleep(100) : End While
         End Using
+        Stubs.StopAll()
         Console.WriteLine($"{_passed} passed, {_failed} failed")
         Return If(_failed = 0 AndAlso _passed > 0, 0, 1)
     End Function

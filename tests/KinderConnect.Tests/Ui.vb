@@ -71,6 +71,16 @@ Friend Module Ui
         Next
     End Sub
 
+    ''' <summary>Sets a private field of the program's object, as its constructor would.</summary>
+    Friend Sub SetField(target As Object, name As String, value As Object)
+        target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(target, value)
+    End Sub
+
+    ''' <summary>Calls a non-public method of the program's object, as its event wiring would.</summary>
+    Friend Function CallPrivate(target As Object, name As String, ParamArray args As Object()) As Object
+        Return target.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, args)
+    End Function
+
     ''' <summary>Pumps messages until done() holds; fails after the given seconds.</summary>
     Friend Sub Pump(done As Func(Of Boolean), Optional seconds As Integer = 60)
         Dim until = DateTime.Now.AddSeconds(seconds)
