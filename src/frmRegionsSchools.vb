@@ -219,7 +219,7 @@ Friend NotInheritable Class frmRegionsSchools
 
     Private Sub Grid1_EditingControlShowing(sender As Object, e As DataGridViewEditingControlShowingEventArgs) Handles Grid1.EditingControlShowing
         If _mode <> KinderConnectShared.FrmRegionsSchoolsMode.ConfigureSchools Then Return
-        If Grid1.CurrentCell.ColumnIndex <> 21 Then Return
+        If Grid1.CurrentCell.ColumnIndex <> colSchoolProviderID.Index Then Return
         Dim tb As DataGridViewTextBoxEditingControl = CType(e.Control, DataGridViewTextBoxEditingControl)
         AddHandler tb.KeyPress, AddressOf My_KeyPress
         AddHandler tb.KeyUp, AddressOf My_KeyUp

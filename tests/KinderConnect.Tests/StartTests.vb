@@ -3,7 +3,6 @@ Imports Xunit
 ''' <summary>Job 1 (start), job 14 (unhandled error) and job 15 (Exit).</summary>
 Public Class StartTests
     Friend Shared Function StartMain() As frmMain
-        Ui.Reset()
         Dim main As New frmMain()
         main.Show()
         Return main
@@ -62,7 +61,7 @@ Public Class StartTests
     <Fact> Public Sub ExitClosesTheProgram()
         Stubs.FreshDatabase()
         Using main = StartMain()
-            main.btnExit.PerformClick()
+            Ui.Click(main.btnExit)
             Assert.False(main.Visible)
         End Using
     End Sub

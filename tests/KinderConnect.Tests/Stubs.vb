@@ -35,6 +35,7 @@ Friend Module Stubs
 
     ''' <summary>Restarts the database stand-in on the data file as it is (keep) or on the sample.</summary>
     Friend Sub FreshDatabase(Optional keep As Boolean = False)
+        Ui.Reset()
         StopProcess(_database)
         If Not keep Then File.Copy(Path.Combine(Root, "stubs/HostDatabase/sample-data.xml"), DataFile, True)
         Dim port = New SqlConnectionStringBuilder(ConnectionString).DataSource.Split(","c)(1)

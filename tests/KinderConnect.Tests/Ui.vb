@@ -1,74 +1,119 @@
 Imports System.Reflection
 
 ''' <summary>
-''' Test helper: answers the windows that the program opens, from a WinForms timer on the test's
-''' thread (it keeps ticking inside modal loops), and pumps messages while a test waits.
+''' Test helper: answers the windows that the program opens. A watcher thread finds each new modal
+''' window and hands the answer to the window's own thread with BeginInvoke, so it also runs inside
+''' nested modal loops. Pump lets a test wait while messages are handled.
 ''' </summary>
 Friend Module Ui
     ''' <summary>Every message box seen, as "caption: text".</summary>
     Friend ReadOnly Shown As New List(Of String)
+    Private ReadOnly _errors As New List(Of Exception)
     Private ReadOnly _steps As New List(Of KeyValuePair(Of Func(Of Form, Boolean), Action(Of Form)))
     Private ReadOnly _handled As New HashSet(Of Form)
-    Private _timer As Timer
+    Private _watcher As Threading.Thread
 
-    ''' <summary>Starts a test: forgets earlier steps and message boxes.</summary>
+    ''' <summary>Starts a test: forgets earlier steps, failures and message boxes.</summary>
     Friend Sub Reset()
-        If _timer IsNot Nothing Then _timer.Dispose()
-        Shown.Clear() : _steps.Clear() : _handled.Clear()
-        _timer = New Timer With {.Interval = 50}
-        AddHandler _timer.Tick, AddressOf Tick
-        _timer.Start()
+        SyncLock _steps
+            Shown.Clear() : _steps.Clear() : _handled.Clear() : _errors.Clear()
+        End SyncLock
+        If _watcher Is Nothing Then
+            _watcher = New Threading.Thread(AddressOf Watch) With {.IsBackground = True}
+            _watcher.Start()
+        End If
+    End Sub
+
+    ''' <summary>Throws the first failure met inside a dialog step.</summary>
+    Friend Sub Done()
+        SyncLock _steps
+            If _errors.Count > 0 Then Throw New Exception("In a dialog: " & _errors(0).Message, _errors(0))
+        End SyncLock
+    End Sub
+
+    ''' <summary>Clicks a button of the program, then throws the first failure of the dialogs it opened.</summary>
+    Friend Sub Click(button As Button)
+        button.PerformClick()
+        Done()
     End Sub
 
     ''' <summary>The next dialog of type T, once ready(form) holds, gets act(form).</summary>
     Friend Sub OnDialog(Of T As Form)(act As Action(Of T), Optional ready As Func(Of T, Boolean) = Nothing)
-        _steps.Add(New KeyValuePair(Of Func(Of Form, Boolean), Action(Of Form))(
+        SyncLock _steps
+            _steps.Add(New KeyValuePair(Of Func(Of Form, Boolean), Action(Of Form))(
             Function(f) TypeOf f Is T AndAlso (ready Is Nothing OrElse ready(DirectCast(f, T))),
             Sub(f) act(DirectCast(f, T))))
+        End SyncLock
     End Sub
 
     ''' <summary>The next message box whose text holds part is answered with result.</summary>
     Friend Sub Answer(part As String, result As DialogResult)
-        _steps.Add(New KeyValuePair(Of Func(Of Form, Boolean), Action(Of Form))(
+        SyncLock _steps
+            _steps.Add(New KeyValuePair(Of Func(Of Form, Boolean), Action(Of Form))(
             Function(f) IsMessageBox(f) AndAlso MessageText(f).Contains(part),
             Sub(f) f.DialogResult = result))
+        End SyncLock
     End Sub
 
     Friend Function ShownText() As String
-        Return String.Join(Environment.NewLine, Shown)
+        SyncLock _steps
+            Return String.Join(Environment.NewLine, Shown)
+        End SyncLock
     End Function
 
     Private Function IsMessageBox(f As Form) As Boolean
         Return f.GetType().Name = "MessageBoxForm"
     End Function
 
+    ''' <summary>True once the form's Shown event was raised, that is once its Load has finished.</summary>
+    Private Function IsShown(f As Form) As Boolean
+        Return IsMessageBox(f) OrElse CBool(GetType(Form).GetField("shown_raised", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))
+    End Function
+
     Private Function MessageText(f As Form) As String
         Return f.Text & ": " & CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))
     End Function
 
-    Private Sub Tick(sender As Object, e As EventArgs)
-        Dim forms As Form()
+    Private Sub Watch()
+        Do
+            Threading.Thread.Sleep(50)
+            Dim forms As Form()
+            Try
+                forms = Application.OpenForms.Cast(Of Form).ToArray()
+            Catch ex As Exception
+                Continue Do
+            End Try
+            For Each f In forms
+                Dim act As Action(Of Form) = Nothing
+                SyncLock _steps
+                    If _handled.Contains(f) OrElse f.IsDisposed OrElse Not f.Visible OrElse Not f.Modal OrElse Not IsShown(f) Then Continue For
+                    Dim stepIndex = _steps.FindIndex(Function(s) s.Key(f))
+                    If IsMessageBox(f) Then
+                        _handled.Add(f)
+                        Shown.Add(MessageText(f))
+                        act = Sub(box) box.DialogResult = DialogResult.OK
+                    ElseIf stepIndex >= 0 Then
+                        _handled.Add(f)
+                    End If
+                    If stepIndex >= 0 Then
+                        act = _steps(stepIndex).Value
+                        _steps.RemoveAt(stepIndex)
+                    End If
+                End SyncLock
+                If act IsNot Nothing Then f.BeginInvoke(New MethodInvoker(Sub() Run(act, f)))
+            Next
+        Loop
+    End Sub
+
+    Private Sub Run(act As Action(Of Form), f As Form)
         Try
-            forms = Application.OpenForms.Cast(Of Form).ToArray()
-        Catch ex As InvalidOperationException
-            Return
+            act(f)
+        Catch ex As Exception
+            SyncLock _steps
+                _errors.Add(ex)
+            End SyncLock
+            If Not f.IsDisposed Then f.DialogResult = DialogResult.Cancel
         End Try
-        For Each f In forms
-            If _handled.Contains(f) OrElse Not f.Visible OrElse Not f.Modal Then Continue For
-            Dim stepIndex = _steps.FindIndex(Function(s) s.Key(f))
-            If IsMessageBox(f) Then
-                _handled.Add(f)
-                Shown.Add(MessageText(f))
-                If stepIndex < 0 Then f.DialogResult = DialogResult.OK
-            ElseIf stepIndex >= 0 Then
-                _handled.Add(f)
-            End If
-            If stepIndex >= 0 Then
-                Dim act = _steps(stepIndex).Value
-                _steps.RemoveAt(stepIndex)
-                act(f)
-            End If
-        Next
     End Sub
 
     ''' <summary>Sets a private field of the program's object, as its constructor would.</summary>
@@ -85,6 +130,7 @@ Friend Module Ui
     Friend Sub Pump(done As Func(Of Boolean), Optional seconds As Integer = 60)
         Dim until = DateTime.Now.AddSeconds(seconds)
         While Not done()
+            Ui.Done()
             If DateTime.Now > until Then Throw New TimeoutException("Waited in vain; message boxes: " & ShownText())
             Application.DoEvents()
             Threading.Thread.Sleep(20)
