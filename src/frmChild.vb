@@ -440,11 +440,12 @@ Friend NotInheritable Class frmChild
                     If MessageBox.Show(Me, s, msg, MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) = Windows.Forms.DialogResult.Yes Then
                         Grid1.BeginEdit(False)
                         rw.IsConfirmed = True
-                        ' Yes replaces the stored ID with the returned one and marks it confirmed.
-                        ' No changes nothing.
-                        rw.PcKcChildId = response.childIDs(0).id
                         _isDirty = True
                         Grid1.EndEdit()
+                        ' Yes replaces the stored ID with the returned one and marks it confirmed.
+                        ' No changes nothing. It is set after EndEdit, which under Mono writes the
+                        ' open ID cell's old text back into the row.
+                        rw.PcKcChildId = response.childIDs(0).id
                         Grid1.Refresh()
                         OutputLine("Is confirmed set to true", OutStyle.InfoBold)
                     End If

@@ -1,0 +1,111 @@
+Imports Xunit
+
+''' <summary>Jobs 4 and 6: the dialogs that ask the web service stand-in.</summary>
+Public Class ServiceTests
+    Private Shared Sub SavePassword(password As String)
+        KinderConnectPassword = New Password With {.PasswordValue = password}
+        StoredProcedures.SaveKinderConnectPassword()
+    End Sub
+
+    <Fact> Public Sub AgenciesComeFromTheServiceAndEachIsLinkedToOneNumberField()
+        Stubs.FreshDatabase() : Stubs.EnsureService() : SavePassword("Pass123")
+        Using main = StartTests.StartMain()
+            Ui.OnDialog(Of frmAgency)(
+                Sub(f)
+                    Assert.Equal({"County Child Care Agency", "State Subsidy Agency"}, f.cmbAgency.Items.Cast(Of KinderConnectAgency).Select(Function(a) a.AgencyName))
+                    Assert.Equal({"", "KC Agency A ID", "KC Agency B ID", "KC Spare ID"}, f.cmbUserDefined.Items.Cast(Of UserDefinedField).Select(Function(u) u.UserDefinedDescription))
+                    f.cmbAgency.SelectedIndex = 0 : f.cmbUserDefined.SelectedIndex = 1
+                    f.cmbAgency.SelectedIndex = 1 : f.cmbUserDefined.SelectedIndex = 1
+                    f.cmbUserDefined.SelectedIndex = 2
+                    f.btnExit.PerformClick()
+                End Sub, Function(f) f.btnExit.Enabled)
+            Ui.Click(main.btnAgencies)
+        End Using
+        Assert.Contains("it is in use by the County Child Care Agency agency!", Ui.ShownText())
+        Dim first = Setup.Saved(RecType.RECTYPE_AGENCY_USER_DEFINED_LINK, "1")
+        Assert.Equal({"101", "County Child Care Agency"}, {first.Data1, first.Data2})
+        Assert.Equal("102", Setup.Saved(RecType.RECTYPE_AGENCY_USER_DEFINED_LINK, "2").Data1)
+    End Sub
+
+    <Fact> Public Sub SavedAgencyTheServiceNoLongerReturnsComesBackMissing()
+        Stubs.FreshDatabase() : Stubs.EnsureService() : SavePassword("Pass123")
+        StoredProcedures.SaveAgencyUserDefinedLinkRecords(New ComponentModel.BindingList(Of KinderConnectAgency) From {
+            New KinderConnectAgency With {.AgencyId = 7, .AgencyName = "Closed Agency", .UserDefinedFieldId = 103}})
+        Using main = StartTests.StartMain()
+            Ui.OnDialog(Of frmAgency)(
+                Sub(f)
+                    Assert.Contains("Closed Agency <Missing>", f.cmbAgency.Items.Cast(Of KinderConnectAgency).Select(Function(a) a.AgencyName))
+                    f.btnExit.PerformClick()
+                End Sub, Function(f) f.btnExit.Enabled)
+            Ui.Click(main.btnAgencies)
+        End Using
+        Assert.Contains("Kinder Connect Agencies: ""Closed Agency"" were Not returned", Ui.ShownText())
+        Assert.Equal("Closed Agency", Setup.Saved(RecType.RECTYPE_AGENCY_USER_DEFINED_LINK, "7").Data2)
+    End Sub
+
+    <Fact> Public Sub WrongPasswordGetsNoAgencies()
+        Stubs.FreshDatabase() : Stubs.EnsureService() : SavePassword("Wrong")
+        Using main = StartTests.StartMain()
+            Ui.OnDialog(Of frmAgency)(
+                Sub(f)
+                    Assert.Equal(0, f.cmbAgency.Items.Count)
+                    f.btnExit.PerformClick()
+                End Sub, Function(f) f.btnExit.Enabled)
+            Ui.Click(main.btnAgencies)
+        End Using
+        Assert.Contains("The Provider Password has been rejected as invalid.", Ui.ShownText())
+    End Sub
+
+    <Fact> Public Sub ChildIdsAreConfirmedOfferedOrReportedAndSaved()
+        Stubs.FreshDatabase() : Stubs.EnsureService() : Setup.Configure()
+        Using main = StartTests.StartMain()
+            Ui.OnDialog(Of frmChild)(
+                Sub(f)
+                    Dim confirm = Sub(first As String)
+                                      f.Grid1.CurrentCell = f.Grid1.Rows.Cast(Of DataGridViewRow).First(Function(r) CType(r.DataBoundItem, KcPcChild).PcFirst = first).Cells(8)
+                                      f.btnConfirm.PerformClick()
+                                      Ui.Pump(Function() f.btnConfirm.Enabled)
+                                  End Sub
+                    Ui.Answer("Kinder Connect returned the ID: 5002", DialogResult.Yes)
+                    Ui.Answer("One of these is a match", DialogResult.Yes)
+                    For Each first In {"Ann", "Ben", "Fay", "Cara"}
+                        confirm(first)
+                    Next
+                    f.cmbSchool.SelectedIndex = 1
+                    confirm("Eve")
+                    KinderConnectPassword.PasswordValue = "Wrong"
+                    confirm("Eve")
+                    f.btnExit.PerformClick()
+                End Sub)
+            Ui.Click(main.btnChildIds)
+        End Using
+        Dim shown = Ui.ShownText()
+        Assert.Contains("ID Found: The Kinder Connect ID has been confirmed for: Lee Ann, B", shown)
+        Assert.Contains("must have a date of birth", shown)
+        Assert.Contains("The selected child Gray Eve was not found", shown)
+        Assert.Contains("Provider Password or ID Failed", shown)
+        Assert.True(5002 = StoredProcedures.GetChildren(10, 101).Single(Function(c) c.PcFirst = "Ben").AsLoadedPcKcChildId, shown)
+        For Each person In {"1001", "1002", "1006"}
+            Assert.NotNull(Setup.Saved(RecType.RECTYPE_KC_CHILD_ID_CONFIRMED, person & "110"))
+        Next
+    End Sub
+
+    <Fact> Public Sub ChildIdCellTakesDigitsOnly()
+        Stubs.FreshDatabase() : Setup.Configure()
+        Using main = StartTests.StartMain()
+            Ui.OnDialog(Of frmChild)(
+                Sub(f)
+                    f.Grid1.CurrentCell = f.Grid1.Rows(0).Cells(8)
+                    f.Grid1.BeginEdit(True)
+                    Dim letter As New KeyPressEventArgs("x"c), digit As New KeyPressEventArgs("7"c)
+                    Ui.CallPrivate(f.Grid1.EditingControl, "OnKeyPress", letter)
+                    Ui.CallPrivate(f.Grid1.EditingControl, "OnKeyPress", digit)
+                    Assert.True(letter.Handled)
+                    Assert.False(digit.Handled)
+                    f.Grid1.CancelEdit()
+                    f.btnCancel.PerformClick()
+                End Sub)
+            Ui.Click(main.btnChildIds)
+        End Using
+    End Sub
+End Class
