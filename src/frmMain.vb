@@ -138,9 +138,9 @@ Friend NotInheritable Class frmMain
         End If
 
 
-        ' The trailing backslash is needed because file names are appended straight onto this
+        ' The trailing separator is needed because file names are appended straight onto this
         ' path.
-        _myDataPath = Application.StartupPath & "\"
+        _myDataPath = Application.StartupPath & IO.Path.DirectorySeparatorChar
 
         btnProcess.Enabled = False
         btnNotepad.Enabled = False
