@@ -17,7 +17,6 @@ Public Class SettingsTests
             Assert.Equal(NewYorkApi, KinderConnectServiceUrl)
         End Using
         Assert.Equal("https://www.ccta-newyork.com/Provider", Setup.Saved(RecType.RECTYPE_KC_PROVIDER_URL, "-2").Data1)
-        KinderConnectServiceUrl = Nothing
         Stubs.FreshDatabase(keep:=True)
         Using main = StartTests.StartMain()
             Assert.Equal(NewYorkApi, KinderConnectServiceUrl)

@@ -2,7 +2,11 @@ Imports Xunit
 
 ''' <summary>Job 1 (start), job 14 (unhandled error) and job 15 (Exit).</summary>
 Public Class StartTests
+    ''' <summary>Opens the main window as a new start of the program would, with no shared state left.</summary>
     Friend Shared Function StartMain() As frmMain
+        KinderConnectProviderUrl = Nothing
+        KinderConnectServiceUrl = Nothing
+        AttendanceUploader.SaveXML = False
         Dim main As New frmMain()
         main.Show()
         Return main
