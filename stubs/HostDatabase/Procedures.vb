@@ -110,6 +110,19 @@ Friend Module Procedures
         Return If(t.Rows.Count = 0, 1, Rows(t).Max(Function(r) Int(r, column)) + 1)
     End Function
 
+    ''' <summary>Adds a row with the next id in idColumn and the given values.</summary>
+    Private Function InsertRow(s As Session, table As String, idColumn As String, values As Dictionary(Of String, Object)) As Outcome
+        Return Store.Write(s,
+            Function(d)
+                Dim t As DataTable = d.Tables(table)
+                Dim r As DataRow = t.NewRow()
+                r(idColumn) = NextId(t, idColumn)
+                SetAll(r, values)
+                t.Rows.Add(r)
+                Return Outcome.Wrote(CmdInsert, 1)
+            End Function)
+    End Function
+
     ' ---- users, schools -----------------------------------------------------------------------
 
     Private Function UserRead(s As Session, a As Args) As Outcome
@@ -170,16 +183,7 @@ Friend Module Procedures
     End Sub
 
     Private Function ExtrasInsert(s As Session, a As Args) As Outcome
-        Dim values = ExtrasValues(a)
-        Return Store.Write(s,
-            Function(d)
-                Dim t As DataTable = d.Tables("G_ExtrasData")
-                Dim r As DataRow = t.NewRow()
-                r("ExtraDataID") = NextId(t, "ExtraDataID")
-                SetAll(r, values)
-                t.Rows.Add(r)
-                Return Outcome.Wrote(CmdInsert, 1)
-            End Function)
+        Return InsertRow(s, "G_ExtrasData", "ExtraDataID", ExtrasValues(a))
     End Function
 
     Private Function ExtrasUpdate(s As Session, a As Args) As Outcome
@@ -225,18 +229,8 @@ Friend Module Procedures
     End Function
 
     Private Function DataInsert(s As Session, a As Args) As Outcome
-        Dim fieldId As Integer = a.Int("UserDefinedFieldId"), targetId As Integer = a.Int("TargetId"), value As Integer = a.Int("DecValue")
-        Return Store.Write(s,
-            Function(d)
-                Dim t As DataTable = d.Tables("G_UserDefinedData")
-                Dim r As DataRow = t.NewRow()
-                r("UserDefinedDataID") = NextId(t, "UserDefinedDataID")
-                r("UserDefinedFieldID") = fieldId
-                r("TargetID") = targetId
-                r("DecValue") = value
-                t.Rows.Add(r)
-                Return Outcome.Wrote(CmdInsert, 1)
-            End Function)
+        Return InsertRow(s, "G_UserDefinedData", "UserDefinedDataID", New Dictionary(Of String, Object) From {
+            {"UserDefinedFieldID", a.Int("UserDefinedFieldId")}, {"TargetID", a.Int("TargetId")}, {"DecValue", a.Int("DecValue")}})
     End Function
 
     Private Function DataDelete(s As Session, a As Args) As Outcome
@@ -323,14 +317,6 @@ Friend Module Procedures
             {"Severity", a.Int("Severity")}, {"EventType", a.Int("EventType")}, {"Component", a.Int("Component")},
             {"EventDate", a.Dat("EventDate")}, {"ZalnevelUserID", a.Int("ZalnevelUserID")}, {"Computer", a.Str("Computer")},
             {"EventMessage", a.Str("EventMessage")}, {"SchoolID", a.Int("SchoolID")}}
-        Return Store.Write(s,
-            Function(d)
-                Dim t As DataTable = d.Tables("G_EventLog")
-                Dim r As DataRow = t.NewRow()
-                r("EventLogID") = NextId(t, "EventLogID")
-                SetAll(r, values)
-                t.Rows.Add(r)
-                Return Outcome.Wrote(CmdInsert, 1)
-            End Function)
+        Return InsertRow(s, "G_EventLog", "EventLogID", values)
     End Function
 End Module

@@ -18,7 +18,7 @@ Public Class ServiceTests
                     f.cmbAgency.SelectedIndex = 1 : f.cmbUserDefined.SelectedIndex = 1
                     f.cmbUserDefined.SelectedIndex = 2
                     f.btnExit.PerformClick()
-                End Sub, Function(f) f.btnExit.Enabled)
+                End Sub, Function(f) f.cmbAgency.DataSource IsNot Nothing)
             Ui.Click(main.btnAgencies)
         End Using
         Assert.Contains("it is in use by the County Child Care Agency agency!", Ui.ShownText())
@@ -36,7 +36,7 @@ Public Class ServiceTests
                 Sub(f)
                     Assert.Contains("Closed Agency <Missing>", f.cmbAgency.Items.Cast(Of KinderConnectAgency).Select(Function(a) a.AgencyName))
                     f.btnExit.PerformClick()
-                End Sub, Function(f) f.btnExit.Enabled)
+                End Sub, Function(f) f.cmbAgency.DataSource IsNot Nothing)
             Ui.Click(main.btnAgencies)
         End Using
         Assert.Contains("Kinder Connect Agencies: ""Closed Agency"" were Not returned", Ui.ShownText())
@@ -50,7 +50,7 @@ Public Class ServiceTests
                 Sub(f)
                     Assert.Equal(0, f.cmbAgency.Items.Count)
                     f.btnExit.PerformClick()
-                End Sub, Function(f) f.btnExit.Enabled)
+                End Sub, Function(f) f.cmbAgency.DataSource IsNot Nothing)
             Ui.Click(main.btnAgencies)
         End Using
         Assert.Contains("The Provider Password has been rejected as invalid.", Ui.ShownText())
@@ -95,14 +95,7 @@ Public Class ServiceTests
         Using main = StartTests.StartMain()
             Ui.OnDialog(Of frmChild)(
                 Sub(f)
-                    f.Grid1.CurrentCell = f.Grid1.Rows(0).Cells(8)
-                    f.Grid1.BeginEdit(True)
-                    Dim letter As New KeyPressEventArgs("x"c), digit As New KeyPressEventArgs("7"c)
-                    Ui.CallPrivate(f.Grid1.EditingControl, "OnKeyPress", letter)
-                    Ui.CallPrivate(f.Grid1.EditingControl, "OnKeyPress", digit)
-                    Assert.True(letter.Handled)
-                    Assert.False(digit.Handled)
-                    f.Grid1.CancelEdit()
+                    Assert.True(Ui.TakesDigitsOnly(f.Grid1, f.Grid1.Rows(0).Cells(8)))
                     f.btnCancel.PerformClick()
                 End Sub)
             Ui.Click(main.btnChildIds)

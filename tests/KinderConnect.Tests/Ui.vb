@@ -116,6 +116,17 @@ Friend Module Ui
         End Try
     End Sub
 
+    ''' <summary>Opens the cell's editor and types a letter and a digit; True when only the digit gets in.</summary>
+    Friend Function TakesDigitsOnly(grid As DataGridView, cell As DataGridViewCell) As Boolean
+        grid.CurrentCell = cell
+        grid.BeginEdit(True)
+        Dim letter As New KeyPressEventArgs("x"c), digit As New KeyPressEventArgs("7"c)
+        CallPrivate(grid.EditingControl, "OnKeyPress", letter)
+        CallPrivate(grid.EditingControl, "OnKeyPress", digit)
+        grid.CancelEdit()
+        Return letter.Handled AndAlso Not digit.Handled
+    End Function
+
     ''' <summary>Sets a private field of the program's object, as its constructor would.</summary>
     Friend Sub SetField(target As Object, name As String, value As Object)
         target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(target, value)
