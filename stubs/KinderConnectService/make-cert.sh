@@ -9,10 +9,12 @@ CA_TRUST="/usr/local/share/ca-certificates/kinderconnect-standin-ca.crt"
 mkdir -p "$OUT"
 cd "$OUT"
 
-# 1. Own CA (kept once made, so the trusted CA stays the same between runs).
+# 1. Own CA (kept once made, so the trusted CA stays the same between runs). Its name is new each
+#    time: a machine may still trust the CA of an earlier work tree, and two CAs of one name
+#    confuse the chain check.
 if [ ! -s ca.key ] || [ ! -s ca.crt ]; then
   openssl req -x509 -newkey rsa:2048 -nodes -sha256 -days 3650 \
-    -keyout ca.key -out ca.crt -subj "/CN=KinderConnect Stand-in Local CA" \
+    -keyout ca.key -out ca.crt -subj "/CN=KinderConnect Stand-in Local CA $(date +%Y%m%d%H%M%S)-$RANDOM" \
     -addext "basicConstraints=critical,CA:TRUE" -addext "keyUsage=critical,keyCertSign,cRLSign" \
     -addext "subjectKeyIdentifier=hash"
   rm -f server.crt server.pfx

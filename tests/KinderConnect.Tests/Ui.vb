@@ -11,12 +11,13 @@ Friend Module Ui
     Private ReadOnly _errors As New List(Of Exception)
     Private ReadOnly _steps As New List(Of KeyValuePair(Of Func(Of Form, Boolean), Action(Of Form)))
     Private ReadOnly _handled As New HashSet(Of Form)
+    Private ReadOnly _waiting As New Dictionary(Of Form, DateTime)
     Private _watcher As Threading.Thread
 
     ''' <summary>Starts a test: forgets earlier steps, failures and message boxes.</summary>
     Friend Sub Reset()
         SyncLock _steps
-            Shown.Clear() : _steps.Clear() : _handled.Clear() : _errors.Clear()
+            Shown.Clear() : _steps.Clear() : _handled.Clear() : _errors.Clear() : _waiting.Clear()
         End SyncLock
         If _watcher Is Nothing Then
             _watcher = New Threading.Thread(AddressOf Watch) With {.IsBackground = True}
@@ -94,6 +95,13 @@ Friend Module Ui
                         act = Sub(box) box.DialogResult = DialogResult.OK
                     ElseIf stepIndex >= 0 Then
                         _handled.Add(f)
+                    ElseIf Not _waiting.ContainsKey(f) Then
+                        _waiting(f) = DateTime.Now
+                    ElseIf DateTime.Now - _waiting(f) > TimeSpan.FromSeconds(60) Then
+                        ' A window no step answers fails the test instead of hanging it.
+                        _handled.Add(f)
+                        _errors.Add(New TimeoutException(f.Name & " was left open"))
+                        act = Sub(w) w.DialogResult = DialogResult.Cancel
                     End If
                     If stepIndex >= 0 Then
                         act = _steps(stepIndex).Value
