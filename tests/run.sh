@@ -4,7 +4,7 @@
 set -euo pipefail
 cd "$(dirname "$0")/.."
 dotnet build KinderConnect.slnx -nologo -v q
-stubs/KinderConnectService/make-cert.sh >/dev/null
+stubs/KinderConnectService/make-cert.sh > /tmp/kc-make-cert.log 2>&1 || { cat /tmp/kc-make-cert.log; exit 1; }
 export MONO_IOMAP=all PATH="$PWD/stubs/Notepad:$PATH"
 run=(mono tests/KinderConnect.Tests/bin/Debug/net48/KinderConnect.Tests.exe
   "Data Source=127.0.0.1,14339;Initial Catalog=Zalnevel;User ID=kc;Password=kc;Connect Timeout=5" 1 10)
