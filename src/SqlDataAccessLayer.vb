@@ -37,6 +37,7 @@ Public NotInheritable Class SqlDataAccessLayer
             Return _command.CommandText
         End Get
         Set(ByVal value As String)
+            If _command IsNot Nothing Then _command.Dispose()
             _command = New SqlCommand(value, _connection, _transaction)
             If value.Trim().IndexOfAny(New Char() {" "c, ControlChars.Tab, ControlChars.Cr, ControlChars.Lf}) < 0 Then
                 _command.CommandType = CommandType.StoredProcedure
