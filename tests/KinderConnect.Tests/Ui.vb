@@ -7,7 +7,7 @@ Imports System.Reflection
 ''' </summary>
 Friend Module Ui
     ''' <summary>Every message box seen, as "caption: text".</summary>
-    Friend ReadOnly Shown As New List(Of String)
+    Private ReadOnly Shown As New List(Of String)
     Private ReadOnly _errors As New List(Of Exception)
     Private ReadOnly _steps As New List(Of KeyValuePair(Of Func(Of Form, Boolean), Action(Of Form)))
     Private ReadOnly _handled As New HashSet(Of Form)
