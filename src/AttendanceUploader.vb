@@ -169,9 +169,11 @@ Friend NotInheritable Class AttendanceUploader
                                 ' from the object's public members.
                                 Dim response As UploadAttendanceResponse = Await WebServiceCalls.TransmitAttendanceAsync(New JavaScriptSerializer().Serialize(attendanceData))
 
-                                ' Status 0 is acceptance and needs no message. Every other status
-                                ' shows a message box and logs the same text as an error.
+                                ' Status 0 is acceptance and needs no message, only the event log
+                                ' row. Every other status shows a message box and logs the same
+                                ' text as an error.
                                 If (response.requestStatusID = 0) Then
+                                    StoredProcedures.WriteEventLog(region.SchoolID, $"Success for {studentCount} persons having {attendanceRecordCount} attendance records at {region.SchoolName} for Agency: {agencyName}.")
                                 Else
                                     ' Provider ID or Password error
                                     Dim userMessageBoxText As String = String.Empty
@@ -288,7 +290,6 @@ Friend NotInheritable Class AttendanceUploader
 
                             ' Reached for every agency, whatever the service returned.
                             OutputString("End Agency: " & agencyName, OutStyle.InfoBold)
-                            StoredProcedures.WriteEventLog(region.SchoolID, $"Success for {studentCount} persons having {attendanceRecordCount} attendance records at {region.SchoolName} for Agency: {agencyName}.")
                         Next
                     End If
 

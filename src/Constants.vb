@@ -48,7 +48,7 @@ Public NotInheritable Class Constants
     ''' </summary>
     Public Shared StateMappings As New Dictionary(Of String, String) From {
         {NewYorkApiProd, "NY"},
-        {MissouriApiProd, "MI"},
+        {MissouriApiProd, "MO"},
         {LouisianaApiProd, "LA"},
         {ArizonaApiProd, "AZ"},
         {TexasApiProd, "TX"}

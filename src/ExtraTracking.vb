@@ -135,16 +135,18 @@ Friend NotInheritable Class ExtraTracking
     Shared Function GetZalnevelUserName(userId As Integer, dbConnectionString As String) As String
         Try
             Dim zalnevelUserName As String = ""
-            Dim sqlConn1 As New SqlConnection(dbConnectionString)
-            sqlConn1.Open()
-            Dim comm1 As New SqlCommand("SELECT UserName FROM G_ZalnevelUser WHERE ZalneVelUserId = @UserId", sqlConn1) With {
-            .CommandType = CommandType.Text
-            }
-            comm1.Parameters.AddWithValue("@UserId", userId)
-            Dim returnVal = comm1.ExecuteScalar
-            If returnVal IsNot Nothing Then
-                zalnevelUserName = returnVal.ToString
-            End If
+            Using sqlConn1 As New SqlConnection(dbConnectionString)
+                sqlConn1.Open()
+                Using comm1 As New SqlCommand("SELECT UserName FROM G_ZalnevelUser WHERE ZalneVelUserId = @UserId", sqlConn1) With {
+                .CommandType = CommandType.Text
+                }
+                    comm1.Parameters.AddWithValue("@UserId", userId)
+                    Dim returnVal = comm1.ExecuteScalar
+                    If returnVal IsNot Nothing Then
+                        zalnevelUserName = returnVal.ToString
+                    End If
+                End Using
+            End Using
             Return zalnevelUserName
         Catch
             Throw
@@ -155,16 +157,18 @@ Friend NotInheritable Class ExtraTracking
         'Returns the value of MinVersionRequired from Extra Status table
         Try
             Dim minVersionRequired As String = ""
-            Dim sqlConn1 As New SqlConnection(dbConnectionString)
-            sqlConn1.Open()
-            Dim comm1 As New SqlCommand("SELECT MinVersionRequired FROM [BAM].[dbo].ExtraStatus WHERE ExtraID = @ExtraID", sqlConn1) With {
-            .CommandType = CommandType.Text
-            }
-            comm1.Parameters.AddWithValue("@ExtraID", extraID)
-            Dim returnVal = comm1.ExecuteScalar
-            If returnVal IsNot Nothing Then
-                minVersionRequired = returnVal.ToString
-            End If
+            Using sqlConn1 As New SqlConnection(dbConnectionString)
+                sqlConn1.Open()
+                Using comm1 As New SqlCommand("SELECT MinVersionRequired FROM [BAM].[dbo].ExtraStatus WHERE ExtraID = @ExtraID", sqlConn1) With {
+                .CommandType = CommandType.Text
+                }
+                    comm1.Parameters.AddWithValue("@ExtraID", extraID)
+                    Dim returnVal = comm1.ExecuteScalar
+                    If returnVal IsNot Nothing Then
+                        minVersionRequired = returnVal.ToString
+                    End If
+                End Using
+            End Using
             Return minVersionRequired
         Catch
             Throw
@@ -173,16 +177,18 @@ Friend NotInheritable Class ExtraTracking
 
     Shared Function GetBAMId(schoolID As Integer, dbConnectionString As String) As Integer
         Dim bamid As Integer
-        Dim sqlConn1 As New SqlConnection(dbConnectionString)
-        sqlConn1.Open()
-        Dim comm1 As New SqlCommand("SELECT value FROM fn_listextendedproperty('IKN', default, default, default, default, default, default )", sqlConn1) With {
-            .CommandType = CommandType.Text
-        }
-        Dim returnVal = comm1.ExecuteScalar
-        If returnVal IsNot Nothing Then
-            bamid = CInt(Replace(DirectCast(returnVal, String), "-", "").Substring(0, 8))
+        Using sqlConn1 As New SqlConnection(dbConnectionString)
+            sqlConn1.Open()
+            Using comm1 As New SqlCommand("SELECT value FROM fn_listextendedproperty('IKN', default, default, default, default, default, default )", sqlConn1) With {
+                .CommandType = CommandType.Text
+            }
+                Dim returnVal = comm1.ExecuteScalar
+                If returnVal IsNot Nothing Then
+                    bamid = CInt(Replace(DirectCast(returnVal, String), "-", "").Substring(0, 8))
 
-        End If
+                End If
+            End Using
+        End Using
         Return bamid
     End Function
 

@@ -404,9 +404,9 @@ Friend Shared Sub SaveChildIdIsConfirmedRecords(schoolID As Integer, agencyID As
 						DAL.AddParameter("@ExtraID", 1)
 						DAL.AddParameter("@RecordType", RecType.RECTYPE_KC_CHILD_ID_CONFIRMED)
 						DAL.AddParameter("@SchoolID", schoolID)
-						' The key joins person, agency and school IDs with no separator. For
-						' example, person 15, agency 2 and school 7 give "1527".
-						DAL.AddParameter("@KeyValue", child.PcPersonId.ToString + agencyID.ToString + schoolID.ToString)
+						' The key joins person, agency and school IDs with "_". For example,
+						' person 15, agency 2 and school 7 give "15_2_7".
+						DAL.AddParameter("@KeyValue", child.PcPersonId.ToString + "_" + agencyID.ToString + "_" + schoolID.ToString)
 						DAL.AddParameter("@Data1", agencyID.ToString())
 						DAL.ExecuteNonQuery()
 					End If
@@ -494,8 +494,8 @@ Friend Shared Sub SaveAgencySchoolLinkRecords(ByVal schoolID As Integer, ByVal a
 				DAL.AddParameter("@ExtraID", 1)
 				DAL.AddParameter("@RecordType", RecType.RECTYPE_AGENCY_SCHOOL_LINK)
 				DAL.AddParameter("@SchoolID", schoolID)
-				'KeyValue: School ID + Agency ID
-				DAL.AddParameter("@KeyValue", schoolID.ToString + id.ToString)
+				'KeyValue: School ID + "_" + Agency ID
+				DAL.AddParameter("@KeyValue", schoolID.ToString + "_" + id.ToString)
 				DAL.AddParameter("@Data1", id.ToString)
 				DAL.ExecuteNonQuery()
 			Next

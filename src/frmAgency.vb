@@ -104,7 +104,9 @@ Friend NotInheritable Class frmAgency
                 a.AgencyId = Integer.Parse(agencyList)
                 a.AgencyName = DefinedAssociations(agencyList).Data2 &
                                " <Missing>"
-                a.UserDefinedFieldId = 242 ' Don't contribute data to this field (because of errors)
+                ' It keeps its stored field, so no other agency can take that field while
+                ' this saved link still holds it.
+                a.UserDefinedFieldId = CInt(DefinedAssociations(agencyList).Data1)
                 _agencyList.Add(a)
                 newTracker = newTracker & DefinedAssociations(agencyList).Data2 & ", "
             End If
@@ -248,8 +250,9 @@ Friend NotInheritable Class frmAgency
         ProgressBar1.MarqueeAnimationSpeed = 30
         ProgressBar1.Style = ProgressBarStyle.Marquee
 
-        ' This is not awaited, so Load returns and the form shows while the request runs.
-        Call GetAgenciesWSAsync()
+        ' Load returns at the request's first wait, so the form shows while the request runs.
+        ' Awaiting it passes an error in it on to the program's unhandled-error handler.
+        Await GetAgenciesWSAsync()
 
     End Sub
 

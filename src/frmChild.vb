@@ -144,7 +144,8 @@ Friend NotInheritable Class frmChild
 
     Private Sub Grid1_CellPainting(ByVal sender As Object, ByVal e As DataGridViewCellPaintingEventArgs) Handles Grid1.CellPainting
         ' Paint the current cell without the default focus cue and draw a focus rectangle inside its bounds
-        If Grid1.Focused AndAlso _
+        ' A grid bound to a school with no children has no current cell.
+        If Grid1.Focused AndAlso Grid1.CurrentCell IsNot Nothing AndAlso _
            e.ColumnIndex = Grid1.CurrentCell.ColumnIndex AndAlso _
            e.RowIndex = Grid1.CurrentCell.RowIndex Then
 
@@ -201,6 +202,9 @@ Friend NotInheritable Class frmChild
         ' The handlers below restrict the ID cell to digits and never leave it empty.
         If Me.Grid1.CurrentCell.ColumnIndex = 8 Then
             Dim tb As DataGridViewTextBoxEditingControl = CType(e.Control, DataGridViewTextBoxEditingControl)
+            ' The grid reuses its editing control, so the handlers of an earlier edit come off first.
+            RemoveHandler tb.KeyPress, AddressOf My_KeyPress
+            RemoveHandler tb.KeyUp, AddressOf My_KeyUp
             AddHandler tb.KeyPress, AddressOf My_KeyPress
             AddHandler tb.KeyUp, AddressOf My_KeyUp
         End If
@@ -297,8 +301,8 @@ Friend NotInheritable Class frmChild
         Dim response As ChildIDResponse
         response = Await WebServiceCalls.GetKinderConnectChildID(_tstAgencyID, _tstProviderID, _tstPassword, _tstFirstName, _tstMiddle, _tstLastName, _tstDob)
 
-        ' Hand the response back to the GUI thread
-        If response IsNot Nothing Then
+        ' Hand the response back to the GUI thread, unless the form was closed while the request ran
+        If response IsNot Nothing AndAlso Not Me.IsDisposed Then
             ' After the Await the method may continue on a thread other than the GUI thread.
             ' Invoke runs ProcessResponse on the thread that owns the controls.
             Me.Invoke(OnComplete, response)
@@ -665,11 +669,9 @@ Done:
             Dim searchKey As String = String.Empty
             If (codes IsNot Nothing) Then
                 For Each rw As KcPcChild In _childList
-                    ' The key is the three IDs run together with no separator. For example, person
-                    ' 12, agency 3 and school 45 give "12345", but person 123, agency 4 and school
-                    ' 5 give the same key. That is why the record's SchoolId and Data1 are
-                    ' compared again before setting the flag.
-                    searchKey = rw.PcPersonId.ToString + agy.AgencyId.ToString + sch.SchoolID.ToString
+                    ' The key is the three IDs joined with "_", as SaveChildIdIsConfirmedRecords
+                    ' writes it. For example, person 12, agency 3 and school 45 give "12_3_45".
+                    searchKey = rw.PcPersonId.ToString + "_" + agy.AgencyId.ToString + "_" + sch.SchoolID.ToString
                     If codes.ContainsKey(searchKey) Then
                         If codes(searchKey).SchoolId = sch.SchoolID AndAlso _
                            CInt(codes(searchKey).Data1) = agy.AgencyId Then

@@ -611,7 +611,7 @@ Friend NotInheritable Class frmMain
                 lockScreen = Nothing
                 isLocked = False
             End If
-            _formLoop.RestoreOpenFormPositions()
+            If _formLoop IsNot Nothing Then _formLoop.RestoreOpenFormPositions()
         Else
             'Call MyBase.WndProc and pass in all other messages
             'that are not being handled specifically by special code.

@@ -221,6 +221,9 @@ Friend NotInheritable Class frmRegionsSchools
         If _mode <> KinderConnectShared.FrmRegionsSchoolsMode.ConfigureSchools Then Return
         If Grid1.CurrentCell.ColumnIndex <> colSchoolProviderID.Index Then Return
         Dim tb As DataGridViewTextBoxEditingControl = CType(e.Control, DataGridViewTextBoxEditingControl)
+        ' The grid reuses its editing control, so the handlers of an earlier edit come off first.
+        RemoveHandler tb.KeyPress, AddressOf My_KeyPress
+        RemoveHandler tb.KeyUp, AddressOf My_KeyUp
         AddHandler tb.KeyPress, AddressOf My_KeyPress
         AddHandler tb.KeyUp, AddressOf My_KeyUp
     End Sub

@@ -13,6 +13,19 @@ Public Class DataLayerTests
         End Using
     End Sub
 
+    <Fact> Public Sub LinkAndConfirmedKeysKeepTheirIdsApart()
+        Stubs.FreshDatabase()
+        StoredProcedures.SaveAgencySchoolLinkRecords(1, New List(Of Integer) From {23})
+        StoredProcedures.SaveAgencySchoolLinkRecords(12, New List(Of Integer) From {3})
+        Assert.Equal(2, StoredProcedures.GetExtrasDataRecords(RecType.RECTYPE_AGENCY_SCHOOL_LINK).Count)
+        For Each confirmed In {(Person:=1001, Agency:=1), (Person:=100, Agency:=11)}
+            StoredProcedures.SaveChildIdIsConfirmedRecords(10, confirmed.Agency, 101, New ComponentModel.BindingList(Of KcPcChild) From {
+                New KcPcChild With {.PcPersonId = confirmed.Person, .IsConfirmed = True}})
+        Next
+        Assert.Equal(2, StoredProcedures.GetExtrasDataRecords(RecType.RECTYPE_KC_CHILD_ID_CONFIRMED).Count)
+        Assert.Equal("", Ui.ShownText())
+    End Sub
+
     <Fact> Public Sub TransactionWithoutCommitIsRolledBack()
         Stubs.FreshDatabase()
         Using dal As New SqlDataAccessLayer

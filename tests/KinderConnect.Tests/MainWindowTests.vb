@@ -63,7 +63,7 @@ Public Class MainWindowTests
         data.ReadXml(Stubs.DataFile)
         Dim events = data.Tables("G_EventLog").Rows.Cast(Of DataRow).Select(Function(r) CStr(r("EventMessage"))).ToArray()
         Assert.Contains("Success for 2 persons having 4 attendance records at North Campus for Agency: County Child Care Agency.", events)
-        Assert.Contains("Success for 1 persons having 1 attendance records at South Campus for Agency: County Child Care Agency.", events)
+        Assert.DoesNotContain("Success for 1 persons having 1 attendance records at South Campus for Agency: County Child Care Agency.", events)
         Assert.Contains("Exported KinderConnect Information [jsmith]", events)
     End Sub
 
@@ -129,6 +129,8 @@ Public Class MainWindowTests
         Stubs.FreshDatabase()
         Using main = StartTests.StartMain()
             Dim place = main.Location, cover As Drawing.Size
+            ' An unlock before any lock leaves the window as it is.
+            Ui.CallPrivate(main, "WndProc", Message.Create(main.Handle, 34640, IntPtr.Zero, IntPtr.Zero))
             Ui.OnDialog(Of LockScreenHelper.LockSplash)(
                 Sub(splash)
                     cover = splash.Size

@@ -34,7 +34,8 @@ Public Class ServiceTests
         Using main = StartTests.StartMain()
             Ui.OnDialog(Of frmAgency)(
                 Sub(f)
-                    Assert.Contains("Closed Agency <Missing>", f.cmbAgency.Items.Cast(Of KinderConnectAgency).Select(Function(a) a.AgencyName))
+                    Dim missing = f.cmbAgency.Items.Cast(Of KinderConnectAgency).Single(Function(a) a.AgencyId = 7)
+                    Assert.Equal({"Closed Agency <Missing>", "103"}, {missing.AgencyName, CStr(missing.UserDefinedFieldId)})
                     f.btnExit.PerformClick()
                 End Sub, Function(f) f.cmbAgency.DataSource IsNot Nothing)
             Ui.Click(main.btnAgencies)
@@ -86,8 +87,50 @@ Public Class ServiceTests
         Assert.Contains("Provider Password or ID Failed", shown)
         Assert.True(5002 = StoredProcedures.GetChildren(10, 101).Single(Function(c) c.PcFirst = "Ben").AsLoadedPcKcChildId, shown)
         For Each person In {"1001", "1002", "1006"}
-            Assert.NotNull(Setup.Saved(RecType.RECTYPE_KC_CHILD_ID_CONFIRMED, person & "110"))
+            Assert.NotNull(Setup.Saved(RecType.RECTYPE_KC_CHILD_ID_CONFIRMED, person & "_1_10"))
         Next
+    End Sub
+
+    <Fact> Public Sub ClosingConfirmChildIdsWhileARequestRunsLeavesTheProgramRunning()
+        Stubs.FreshDatabase() : Stubs.EnsureService() : Setup.Configure()
+        Using main = StartTests.StartMain()
+            Ui.OnDialog(Of frmChild)(
+                Sub(f)
+                    f.Grid1.CurrentCell = f.Grid1.Rows(0).Cells(8)
+                    f.btnConfirm.PerformClick()
+                    f.Close()
+                End Sub)
+            Ui.Click(main.btnChildIds)
+            Dim answered = DateTime.Now.AddSeconds(5)
+            Ui.Pump(Function() DateTime.Now > answered)
+        End Using
+    End Sub
+
+    <Fact> Public Sub SchoolWithNoChildrenShowsAnEmptyGrid()
+        Stubs.FreshDatabase() : Setup.Configure()
+        StoredProcedures.GetRegionsAndSchools(1)
+        RegionSchoolList.Single(Function(s) s.SchoolID = 30).SchoolProviderID = 700200
+        StoredProcedures.SaveSchoolProviderIdLinkRecords(RegionSchoolList)
+        Using main = StartTests.StartMain()
+            Ui.OnDialog(Of frmChild)(
+                Sub(f)
+                    f.cmbSchool.SelectedIndex = 2
+                    f.Grid1.Focus()
+                    Using picture As New Drawing.Bitmap(f.Grid1.Width, f.Grid1.Height)
+                        f.Grid1.DrawToBitmap(picture, New Drawing.Rectangle(Drawing.Point.Empty, picture.Size))
+                    End Using
+                    Assert.Equal({"West Campus", "0"}, {f.cmbSchool.Text, CStr(f.Grid1.RowCount)})
+                    f.btnExit.PerformClick()
+                End Sub)
+            Ui.Click(main.btnChildIds)
+        End Using
+    End Sub
+
+    <Fact> Public Sub ServiceUrlOfAStateFindsThatStatesCredential()
+        Stubs.FreshDatabase()
+        StoredProcedures.SaveKinderConnectUrl(New ExtrasDataRedord With {.RecordType = RecType.RECTYPE_KC_COGNITO_AUTH, .KeyValue = "AWS_CREDENTIALS_ENCRYPTED_MO", .Data1 = "Missouri"}, -1)
+        KinderConnectServiceUrl = Constants.MissouriApiProd
+        Assert.Equal("Missouri", CType(Ui.CallPrivate(New RESTService, "GetAwsSecretDataRecord"), ExtrasDataRedord).Data1)
     End Sub
 
     <Fact> Public Sub ChildIdCellTakesDigitsOnly()

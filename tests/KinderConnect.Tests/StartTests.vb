@@ -24,6 +24,15 @@ Public Class StartTests
         End Using
     End Sub
 
+    <Fact> Public Sub StartLookupsGiveTheirConnectionBack()
+        Stubs.FreshDatabase()
+        Dim oneConnection = Stubs.ConnectionString & ";Max Pool Size=1;Connect Timeout=2"
+        For round = 1 To 2
+            Assert.Equal("jsmith", ExtraTracking.GetZalnevelUserName(1, oneConnection))
+            Assert.NotEqual(0, ExtraTracking.GetBAMId(10, oneConnection))
+        Next
+    End Sub
+
     <Fact> Public Sub WrongCommandLineClosesTheWindow()
         For Each args In {"", """Data Source=127.0.0.1,1"" one 10"}
             Using p = Process.Start(New ProcessStartInfo("mono", $"""{IO.Path.Combine(Stubs.Root, "src/bin/Debug/net48/KinderConnect.exe")}"" {args}") With {.UseShellExecute = False})
