@@ -296,8 +296,9 @@ Friend NotInheritable Class frmAgency
         End If
 
         ' This is reached on every path, including a null response and error codes, so the
-        ' progress bar is always stopped and Exit is re-enabled.
-        Invoke(New MethodInvoker(AddressOf WorkThreadComplete))
+        ' progress bar is always stopped and Exit is re-enabled, unless the form was closed
+        ' while the request ran.
+        If Not IsDisposed Then Invoke(New MethodInvoker(AddressOf WorkThreadComplete))
 
     End Function
 
