@@ -17,9 +17,9 @@ Friend NotInheritable Class AttendanceUploader
     Private _password As String = String.Empty
     Private _dateStart As Date
     Private _dateEnd As Date
-    Private _dictionaryOfProviderID As Dictionary(Of String, ExtrasDataRedord)
-    Private _dictionaryOfAgencySchoolLinks As Dictionary(Of String, ExtrasDataRedord)
-    Private _dictionaryOfConfiguredAgencies As Dictionary(Of String, ExtrasDataRedord)
+    Private _dictionaryOfProviderID As Dictionary(Of String, ExtrasDataRecord)
+    Private _dictionaryOfAgencySchoolLinks As Dictionary(Of String, ExtrasDataRecord)
+    Private _dictionaryOfConfiguredAgencies As Dictionary(Of String, ExtrasDataRecord)
     Private _isLoading As Boolean
     Private _workThread As Thread
 
@@ -30,7 +30,7 @@ Friend NotInheritable Class AttendanceUploader
 
     Public Event AllDone()
 
-    Public Sub New(frm As frmMain, password As String, dateStart As Date, dateEnd As Date, dictionaryOfProviderID As Dictionary(Of String, ExtrasDataRedord), dictionaryOfAgencySchoolLinks As Dictionary(Of String, ExtrasDataRedord), dictionaryOfConfiguredAgencies As Dictionary(Of String, ExtrasDataRedord))
+    Public Sub New(frm As frmMain, password As String, dateStart As Date, dateEnd As Date, dictionaryOfProviderID As Dictionary(Of String, ExtrasDataRecord), dictionaryOfAgencySchoolLinks As Dictionary(Of String, ExtrasDataRecord), dictionaryOfConfiguredAgencies As Dictionary(Of String, ExtrasDataRecord))
         _frmMain = frm
         _password = password
         _dateStart = dateStart

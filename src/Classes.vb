@@ -657,7 +657,7 @@ End Class
 ''' IDs and agency keys they must hold integer text. Data1 and Data2 default to "", but KeyValue
 ''' defaults to Nothing.
 ''' </summary>
-Friend NotInheritable Class ExtrasDataRedord
+Friend NotInheritable Class ExtrasDataRecord
     Public ExtrasDataId_Pk As Integer
     Public ExtraID As Integer
     Public RecordType As Byte

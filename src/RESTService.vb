@@ -31,7 +31,7 @@ Public Class RESTService
     ''' gets that code as a suffix. For example, code AB gives "AWS_CREDENTIALS_ENCRYPTED_AB".
     ''' Throws InvalidOperationException when no record has that key.
     ''' </summary>
-    Private Function GetAwsSecretDataRecord() As ExtrasDataRedord
+    Private Function GetAwsSecretDataRecord() As ExtrasDataRecord
         Dim records = StoredProcedures.GetExtrasDataRecords(RecType.RECTYPE_KC_COGNITO_AUTH)
 
         Dim stateCode As String = Nothing
@@ -39,7 +39,7 @@ Public Class RESTService
         Constants.StateMappings.TryGetValue(KinderConnectServiceUrl, stateCode)
 
         Dim key As String = "AWS_CREDENTIALS_ENCRYPTED" & If(String.IsNullOrEmpty(stateCode), "", "_" & stateCode)
-        Dim record As ExtrasDataRedord = Nothing
+        Dim record As ExtrasDataRecord = Nothing
         If records.TryGetValue(key, record) = False Then
             Throw New InvalidOperationException("Unable to find AWS credentials in the database.")
         End If

@@ -81,7 +81,7 @@ Friend Shared Sub GetRegionsAndSchools(ByVal userId As Integer)
 		End Using
 	End Using
 
-	Dim schoolProviderList As Dictionary(Of String, ExtrasDataRedord) = GetExtrasDataRecords(RecType.RECTYPE_SCHOOL_PROVIDER_ID_LINK)
+	Dim schoolProviderList As Dictionary(Of String, ExtrasDataRecord) = GetExtrasDataRecords(RecType.RECTYPE_SCHOOL_PROVIDER_ID_LINK)
 	If schoolProviderList.Count > 0 Then
 		For Each schoolProvider As RegionSchool In RegionSchoolList
 			' Provider links are keyed by the school ID as text. Data1 must hold a whole
@@ -104,13 +104,13 @@ Friend Shared Sub GetKinderConnectPassword()
 
 	KinderConnectPassword = New KinderConnect.Password()
 
-	Dim kinderConnectPasswordDictionary As Dictionary(Of String, ExtrasDataRedord) = GetExtrasDataRecords(RecType.RECTYPE_COMPANY_PASSWORD)
+	Dim kinderConnectPasswordDictionary As Dictionary(Of String, ExtrasDataRecord) = GetExtrasDataRecords(RecType.RECTYPE_COMPANY_PASSWORD)
 
 	' The password is taken only when exactly one record exists, and it must be keyed "-1",
 	' the KeyValue the save writes. With zero or several records, the new Password keeps its
 	' defaults.
 	If kinderConnectPasswordDictionary IsNot Nothing AndAlso kinderConnectPasswordDictionary.Count = 1 Then
-		Dim passwordRecord As ExtrasDataRedord = kinderConnectPasswordDictionary("-1")
+		Dim passwordRecord As ExtrasDataRecord = kinderConnectPasswordDictionary("-1")
 		KinderConnectPassword.PK = passwordRecord.ExtrasDataId_Pk
 		KinderConnectPassword.PasswordValue = passwordRecord.Data1
 		KinderConnectPassword.AsLoadedPassword = KinderConnectPassword.PasswordValue
@@ -213,9 +213,9 @@ End Function
 
 #Region "extrasData"
 
-Friend Shared Function GetExtrasDataRecords(ByVal recordTypeFilter As RecType) As Dictionary(Of String, ExtrasDataRedord)
+Friend Shared Function GetExtrasDataRecords(ByVal recordTypeFilter As RecType) As Dictionary(Of String, ExtrasDataRecord)
 
-	Dim extrasDataList As New Dictionary(Of String, ExtrasDataRedord)()
+	Dim extrasDataList As New Dictionary(Of String, ExtrasDataRecord)()
 
 	Using DAL As New SqlDataAccessLayer
 		DAL.CreateConnection(DatabaseHelper.GetConnectionString())
@@ -227,7 +227,7 @@ Friend Shared Function GetExtrasDataRecords(ByVal recordTypeFilter As RecType) A
 				' All ExtraID 1 rows are fetched, and the record type is filtered here in the
 				' client.
 				If CInt(tbl.Rows(i)("RecordType").ToString) = CInt(recordTypeFilter) Then
-					Dim extrasDataRecord As New ExtrasDataRedord()
+					Dim extrasDataRecord As New ExtrasDataRecord()
 					extrasDataRecord.ExtrasDataId_Pk = CInt(tbl.Rows(i)("ExtraDataID").ToString)
 					extrasDataRecord.ExtraID = CByte(tbl.Rows(i)("ExtraID").ToString)
 					extrasDataRecord.RecordType = CByte(tbl.Rows(i)("RecordType").ToString)
@@ -377,7 +377,7 @@ Friend Shared Sub SaveChildIdIsConfirmedRecords(schoolID As Integer, agencyID As
 	Try
 
 		'get all extra data records for child IDs for this school and agency
-		Dim itemsToRemove As Dictionary(Of String, ExtrasDataRedord) = GetExtrasDataRecords(RecType.RECTYPE_KC_CHILD_ID_CONFIRMED)
+		Dim itemsToRemove As Dictionary(Of String, ExtrasDataRecord) = GetExtrasDataRecords(RecType.RECTYPE_KC_CHILD_ID_CONFIRMED)
 
 		Using DAL As New SqlDataAccessLayer
 			DAL.CreateConnection(DatabaseHelper.GetConnectionString())
@@ -464,7 +464,7 @@ End Sub
 Friend Shared Sub SaveAgencySchoolLinkRecords(ByVal schoolID As Integer, ByVal agencyIDs As List(Of Integer))
 	Try
 		'get all agency school link records
-		Dim itemsToRemove As Dictionary(Of String, ExtrasDataRedord) = GetExtrasDataRecords(RecType.RECTYPE_AGENCY_SCHOOL_LINK)
+		Dim itemsToRemove As Dictionary(Of String, ExtrasDataRecord) = GetExtrasDataRecords(RecType.RECTYPE_AGENCY_SCHOOL_LINK)
 
 		Dim itemsDeletedPK As New List(Of Integer)
 
@@ -508,7 +508,7 @@ Friend Shared Sub SaveAgencySchoolLinkRecords(ByVal schoolID As Integer, ByVal a
 	End Try
 End Sub
 
-Friend Shared Sub SaveKinderConnectUrl(urlRecord As ExtrasDataRedord, schoolID As Integer)
+Friend Shared Sub SaveKinderConnectUrl(urlRecord As ExtrasDataRecord, schoolID As Integer)
 	' A positive primary key means the record exists and is updated. Anything else inserts a
 	' new record. There is no Try here, so errors reach the caller.
 	If urlRecord.ExtrasDataId_Pk > 0 Then

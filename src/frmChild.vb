@@ -555,7 +555,7 @@ Done:
     ' Load the data into the comboboxes that will support a parent / child data relationship that
     ' allows a School\Provider combination record to be linked to an agency.
     Private Function LoadData() As Boolean
-        Dim athy As Dictionary(Of String, ExtrasDataRedord)
+        Dim athy As Dictionary(Of String, ExtrasDataRecord)
 
         ' Each record gives the agency ID from KeyValue, the UDF ID from Data1 and the name from
         ' Data2. CInt throws if any of these is not numeric.
@@ -663,7 +663,7 @@ Done:
             _childList = StoredProcedures.GetChildren(_schoolId, _agencyUdf)
 
             ' Set the confirmed flag from the saved values
-            Dim codes As Dictionary(Of String, ExtrasDataRedord)
+            Dim codes As Dictionary(Of String, ExtrasDataRecord)
             codes = StoredProcedures.GetExtrasDataRecords(RecType.RECTYPE_KC_CHILD_ID_CONFIRMED)
 
             Dim searchKey As String = String.Empty

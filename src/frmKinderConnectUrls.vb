@@ -10,8 +10,8 @@ Imports KinderConnect.KinderConnectShared
 ''' </summary>
 Public Class frmKinderConnectUrls
     Private schoolId As Integer
-    Private providerExtraDataRecord As ExtrasDataRedord
-    Private serviceExtraDataRecord As ExtrasDataRedord
+    Private providerExtraDataRecord As ExtrasDataRecord
+    Private serviceExtraDataRecord As ExtrasDataRecord
     Private originalValue As String
     Private isClearConfirmd As Boolean
 
@@ -68,11 +68,11 @@ Public Class frmKinderConnectUrls
         ' same saved values, so the form does not start dirty.
         SelectStateBasedOnSavedData()
     End Sub
-    Private Function LoadValueFromExtrasData(recordToLoad As RecType, keyValue As String, uiTextBox As TextBox) As ExtrasDataRedord
-        Dim extrasDataRecord As ExtrasDataRedord
+    Private Function LoadValueFromExtrasData(recordToLoad As RecType, keyValue As String, uiTextBox As TextBox) As ExtrasDataRecord
+        Dim extrasDataRecord As ExtrasDataRecord
 
         Try
-            Dim extrasDataDictionary As Dictionary(Of String, ExtrasDataRedord) = StoredProcedures.GetExtrasDataRecords(recordToLoad)
+            Dim extrasDataDictionary As Dictionary(Of String, ExtrasDataRecord) = StoredProcedures.GetExtrasDataRecords(recordToLoad)
 
             ' If there are records but none has keyValue, the indexer throws and the Catch falls
             ' back to a new empty record.
@@ -90,8 +90,8 @@ Public Class frmKinderConnectUrls
 
         Return extrasDataRecord
     End Function
-    Private Function NewExtrasDataUrlRecord(recordToLoad As RecType, keyValue As String) As ExtrasDataRedord
-        Dim extrasDataRecord As New ExtrasDataRedord
+    Private Function NewExtrasDataUrlRecord(recordToLoad As RecType, keyValue As String) As ExtrasDataRecord
+        Dim extrasDataRecord As New ExtrasDataRecord
         extrasDataRecord.ExtrasDataId_Pk = 0
         extrasDataRecord.ExtraID = 1
         extrasDataRecord.RecordType = CByte(recordToLoad)
@@ -170,7 +170,7 @@ Public Class frmKinderConnectUrls
             MessageBox.Show(Me, ex.Message, "Save", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
-    Private Sub SaveUrlExtraDataRecord(urlRecord As ExtrasDataRedord)
+    Private Sub SaveUrlExtraDataRecord(urlRecord As ExtrasDataRecord)
         If urlRecord IsNot Nothing Then
             If urlRecord.RecordType = CInt(RecType.RECTYPE_KC_PROVIDER_URL) Then
                 urlRecord.Data1 = txtProviderUrl.Text

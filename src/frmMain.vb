@@ -149,7 +149,7 @@ Friend NotInheritable Class frmMain
         StoredProcedures.GetKinderConnectPassword()
 
         ' Load Kinder Connect URL values
-        Dim excd As ExtrasDataRedord = LoadValueFromExtrasData(RecType.RECTYPE_KC_SERVICE_URL, "-3")
+        Dim excd As ExtrasDataRecord = LoadValueFromExtrasData(RecType.RECTYPE_KC_SERVICE_URL, "-3")
         If Not String.IsNullOrEmpty(excd.Data1) Then
             If IsUrlValid(excd.Data1) Then
                 KinderConnectServiceUrl = excd.Data1
@@ -272,9 +272,9 @@ Friend NotInheritable Class frmMain
         End If
 
         ' Each of the three maps must have at least one record before an upload can start.
-        Dim ecdAgencyMap As Dictionary(Of String, ExtrasDataRedord)
-        Dim ecdProviderMap As Dictionary(Of String, ExtrasDataRedord)
-        Dim ecdSchoolProviderMap As Dictionary(Of String, ExtrasDataRedord)
+        Dim ecdAgencyMap As Dictionary(Of String, ExtrasDataRecord)
+        Dim ecdProviderMap As Dictionary(Of String, ExtrasDataRecord)
+        Dim ecdSchoolProviderMap As Dictionary(Of String, ExtrasDataRecord)
 
         ' The Agency-User mapping (holds the Agency name, Id, and list of allowed Order IDs) must exist
         ecdAgencyMap = StoredProcedures.GetExtrasDataRecords(RecType.RECTYPE_AGENCY_USER_DEFINED_LINK)
@@ -358,15 +358,15 @@ Friend NotInheritable Class frmMain
     ''' Returns an empty record when there are no rows, or on any error, including a key that is not
     ''' in the dictionary. Callers must check Data1 for Nothing or empty.
     ''' </summary>
-    Private Function LoadValueFromExtrasData(recordToLoad As RecType, keyValue As String) As ExtrasDataRedord
+    Private Function LoadValueFromExtrasData(recordToLoad As RecType, keyValue As String) As ExtrasDataRecord
         Try
-            Dim dict As Dictionary(Of String, ExtrasDataRedord) = StoredProcedures.GetExtrasDataRecords(recordToLoad)
+            Dim dict As Dictionary(Of String, ExtrasDataRecord) = StoredProcedures.GetExtrasDataRecords(recordToLoad)
             If dict.Count > 0 Then
                 Return dict(keyValue)
             End If
-            Return New ExtrasDataRedord
+            Return New ExtrasDataRecord
         Catch ex As Exception
-            Return New ExtrasDataRedord
+            Return New ExtrasDataRecord
         End Try
     End Function
 
@@ -578,7 +578,7 @@ Friend NotInheritable Class frmMain
             Return
         End If
 
-        Dim ecd As Dictionary(Of String, ExtrasDataRedord) = StoredProcedures.GetExtrasDataRecords(RecType.RECTYPE_AGENCY_USER_DEFINED_LINK)
+        Dim ecd As Dictionary(Of String, ExtrasDataRecord) = StoredProcedures.GetExtrasDataRecords(RecType.RECTYPE_AGENCY_USER_DEFINED_LINK)
         If ecd Is Nothing OrElse ecd.Count < 1 Then
             btnSelectSchool.Enabled = False
             Return

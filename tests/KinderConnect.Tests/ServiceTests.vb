@@ -128,9 +128,9 @@ Public Class ServiceTests
 
     <Fact> Public Sub ServiceUrlOfAStateFindsThatStatesCredential()
         Stubs.FreshDatabase()
-        StoredProcedures.SaveKinderConnectUrl(New ExtrasDataRedord With {.RecordType = RecType.RECTYPE_KC_COGNITO_AUTH, .KeyValue = "AWS_CREDENTIALS_ENCRYPTED_MO", .Data1 = "Missouri"}, -1)
+        StoredProcedures.SaveKinderConnectUrl(New ExtrasDataRecord With {.RecordType = RecType.RECTYPE_KC_COGNITO_AUTH, .KeyValue = "AWS_CREDENTIALS_ENCRYPTED_MO", .Data1 = "Missouri"}, -1)
         KinderConnectServiceUrl = Constants.MissouriApiProd
-        Assert.Equal("Missouri", CType(Ui.CallPrivate(New RESTService, "GetAwsSecretDataRecord"), ExtrasDataRedord).Data1)
+        Assert.Equal("Missouri", CType(Ui.CallPrivate(New RESTService, "GetAwsSecretDataRecord"), ExtrasDataRecord).Data1)
     End Sub
 
     <Fact> Public Sub ChildIdCellTakesDigitsOnly()

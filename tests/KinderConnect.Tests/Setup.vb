@@ -22,7 +22,7 @@ Friend Module Setup
     End Sub
 
     ''' <summary>The saved record of that type and key, or Nothing.</summary>
-    Friend Function Saved(type As RecType, key As String) As ExtrasDataRedord
+    Friend Function Saved(type As RecType, key As String) As ExtrasDataRecord
         Dim records = StoredProcedures.GetExtrasDataRecords(type)
         Return If(records.ContainsKey(key), records(key), Nothing)
     End Function
