@@ -24,7 +24,7 @@ Partial Class frmMain
     Private Sub InitializeComponent()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmMain))
         Me.GroupBox1 = New System.Windows.Forms.GroupBox()
-        Me.ResponseRequestChildIDList = New System.Windows.Forms.RichTextBox()
+        Me.txtMainOutput = New System.Windows.Forms.RichTextBox()
         Me.GroupBox2 = New System.Windows.Forms.GroupBox()
         Me.txtInfo = New System.Windows.Forms.TextBox()
         Me.lblCurrentlySelected = New System.Windows.Forms.Label()
@@ -49,7 +49,7 @@ Partial Class frmMain
         '
         'GroupBox1
         '
-        Me.GroupBox1.Controls.Add(Me.ResponseRequestChildIDList)
+        Me.GroupBox1.Controls.Add(Me.txtMainOutput)
         Me.GroupBox1.Location = New System.Drawing.Point(16, 15)
         Me.GroupBox1.Margin = New System.Windows.Forms.Padding(4, 4, 4, 4)
         Me.GroupBox1.Name = "GroupBox1"
@@ -59,17 +59,17 @@ Partial Class frmMain
         Me.GroupBox1.TabStop = False
         Me.GroupBox1.Text = "Processing Log"
         '
-        'ResponseRequestChildIDList
+        'txtMainOutput
         '
-        Me.ResponseRequestChildIDList.BackColor = System.Drawing.SystemColors.Info
-        Me.ResponseRequestChildIDList.Location = New System.Drawing.Point(15, 27)
-        Me.ResponseRequestChildIDList.Margin = New System.Windows.Forms.Padding(4, 4, 4, 4)
-        Me.ResponseRequestChildIDList.Name = "ResponseRequestChildIDList"
-        Me.ResponseRequestChildIDList.ReadOnly = True
-        Me.ResponseRequestChildIDList.Size = New System.Drawing.Size(627, 614)
-        Me.ResponseRequestChildIDList.TabIndex = 0
-        Me.ResponseRequestChildIDList.TabStop = False
-        Me.ResponseRequestChildIDList.Text = ""
+        Me.txtMainOutput.BackColor = System.Drawing.SystemColors.Info
+        Me.txtMainOutput.Location = New System.Drawing.Point(15, 27)
+        Me.txtMainOutput.Margin = New System.Windows.Forms.Padding(4, 4, 4, 4)
+        Me.txtMainOutput.Name = "txtMainOutput"
+        Me.txtMainOutput.ReadOnly = True
+        Me.txtMainOutput.Size = New System.Drawing.Size(627, 614)
+        Me.txtMainOutput.TabIndex = 0
+        Me.txtMainOutput.TabStop = False
+        Me.txtMainOutput.Text = ""
         '
         'GroupBox2
         '
@@ -324,7 +324,7 @@ Partial Class frmMain
     Friend WithEvents btnAgencies As System.Windows.Forms.Button
     Friend WithEvents btnChildIds As System.Windows.Forms.Button
     Friend WithEvents btnProviderIds As System.Windows.Forms.Button
-    Friend WithEvents ResponseRequestChildIDList As System.Windows.Forms.RichTextBox
+    Friend WithEvents txtMainOutput As System.Windows.Forms.RichTextBox
     Friend WithEvents btnSchoolsAgencies As System.Windows.Forms.Button
     Friend WithEvents btnNotepad As System.Windows.Forms.Button
     Friend WithEvents Label2 As System.Windows.Forms.Label

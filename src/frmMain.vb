@@ -91,7 +91,7 @@ Friend NotInheritable Class frmMain
         End If
 
         WebServiceCalls.setParentForm(Me)
-        SetOutputTextBox(ResponseRequestChildIDList)
+        SetOutputTextBox(txtMainOutput)
 
         SetComputerName(System.Environment.MachineName)
 
@@ -478,11 +478,11 @@ Friend NotInheritable Class frmMain
 
     Private Sub BtnNotePad_Click(sender As Object, e As EventArgs) Handles btnNotepad.Click
 
-        If ResponseRequestChildIDList.Text.Length > 0 Then
+        If txtMainOutput.Text.Length > 0 Then
             Try
                 ' RichTextBox separates lines with LF alone. Replacing LF with Environment.NewLine
                 ' gives the file CRLF lines. The file is overwritten each time.
-                System.IO.File.WriteAllText(_myDataPath & "kc_Output.log", ResponseRequestChildIDList.Text.Replace(ControlChars.Lf, System.Environment.NewLine), System.Text.Encoding.UTF8)
+                System.IO.File.WriteAllText(_myDataPath & "kc_Output.log", txtMainOutput.Text.Replace(ControlChars.Lf, System.Environment.NewLine), System.Text.Encoding.UTF8)
                 Process.Start("notepad", _myDataPath & "kc_Output.log")
             Catch ex As Exception
                 MessageBox.Show(ex.Message, "Display Log", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -499,8 +499,8 @@ Friend NotInheritable Class frmMain
 
 #Region " Controller Events "
 
-    Private Sub txtMainOutput_TextChanged(sender As Object, e As EventArgs) Handles ResponseRequestChildIDList.TextChanged
-        btnNotepad.Enabled = (ResponseRequestChildIDList.Text.Length > 0)
+    Private Sub txtMainOutput_TextChanged(sender As Object, e As EventArgs) Handles txtMainOutput.TextChanged
+        btnNotepad.Enabled = (txtMainOutput.Text.Length > 0)
     End Sub
 
 #End Region

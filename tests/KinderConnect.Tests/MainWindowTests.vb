@@ -23,7 +23,7 @@ Public Class MainWindowTests
                 f.btnOK.PerformClick()
             End Sub)
         Ui.Click(main.btnProcess)
-        Ui.Pump(Function() main.ResponseRequestChildIDList.Text.Contains("All Done"))
+        Ui.Pump(Function() main.txtMainOutput.Text.Contains("All Done"))
     End Sub
 
     <Fact> Public Sub SelectSchoolsShowsTheTickedSchoolsAndCancelKeepsTheEarlierChoice()

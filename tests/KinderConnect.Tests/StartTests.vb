@@ -15,7 +15,7 @@ Public Class StartTests
     <Fact> Public Sub StartLogsUserMachineAndVersions()
         Stubs.FreshDatabase()
         Using main = StartMain()
-            Dim log = main.ResponseRequestChildIDList.Text
+            Dim log = main.txtMainOutput.Text
             Assert.True(main.Visible, Ui.ShownText())
             Assert.Contains("User: Jane Smith", log)
             Assert.Contains("Machine: " & Environment.MachineName, log)
