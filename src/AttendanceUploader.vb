@@ -94,18 +94,18 @@ Friend NotInheritable Class AttendanceUploader
             ' the log shows [1] and [2].
             Dim schoolNumber As Integer = 0
 
-            For Each region As RegionSchool In RegionSchoolList
-                If (region.Selected = True) Then
+            For Each school As RegionSchool In RegionSchoolList
+                If (school.Selected = True) Then
 
                     schoolNumber += 1
-                    OutputString("[" & schoolNumber & "] School : " & region.SchoolName, OutStyle.HeaderBold)
+                    OutputString("[" & schoolNumber & "] School : " & school.SchoolName, OutStyle.HeaderBold)
 
                     ' -1 marks a school without a provider ID entry; it is logged as an error and
                     ' no request is sent for it. A non-numeric Data1 makes CInt throw, which ends
                     ' the whole run through the outer Catch.
                     Dim providerID As Integer = -1
-                    If _dictionaryOfProviderID.ContainsKey(region.SchoolID.ToString) Then
-                        providerID = CInt(_dictionaryOfProviderID.Item(region.SchoolID.ToString).Data1)
+                    If _dictionaryOfProviderID.ContainsKey(school.SchoolID.ToString) Then
+                        providerID = CInt(_dictionaryOfProviderID.Item(school.SchoolID.ToString).Data1)
                     Else
                         OutputString("Skipping School - No Provider ID", OutStyle.ErrBold)
                     End If
@@ -113,30 +113,30 @@ Friend NotInheritable Class AttendanceUploader
                     If providerID > -1 Then
                         ' Every link is scanned and only this school's are kept, so a school with
                         ' no links logs just its header and End School lines.
-                        For Each agencySchoolKVP As String In _dictionaryOfAgencySchoolLinks.Keys
+                        For Each linkKey As String In _dictionaryOfAgencySchoolLinks.Keys
                             ' The link's Data1 is both the key into the configured agencies and,
                             ' through CInt, the agency key given to the stored procedure, so it
                             ' must be integer text.
-                            Dim agencyNameKey As String = _dictionaryOfAgencySchoolLinks.Item(agencySchoolKVP).Data1
+                            Dim agencyKey As String = _dictionaryOfAgencySchoolLinks.Item(linkKey).Data1
 
-                            If _dictionaryOfAgencySchoolLinks.Item(agencySchoolKVP).SchoolId <> region.SchoolID Then
+                            If _dictionaryOfAgencySchoolLinks.Item(linkKey).SchoolId <> school.SchoolID Then
                                 Continue For
                             End If
 
                             ' A Data1 that is not a configured agency key throws
                             ' KeyNotFoundException, ending the whole run.
-                            Dim agencyName As String = _dictionaryOfConfiguredAgencies.Item(agencyNameKey).Data2.Trim()
+                            Dim agencyName As String = _dictionaryOfConfiguredAgencies.Item(agencyKey).Data2.Trim()
                             OutputString("Start Agency: " & agencyName, OutStyle.InfoBold)
 
-                            ' Data1 of a configured agency holds its numeric ID; Data2 holds the
-                            ' display name.
-                            Dim agencyID As Integer = CInt(_dictionaryOfConfiguredAgencies.Item(agencyNameKey).Data1)
+                            ' Data1 of a configured agency holds the ID of its child user defined
+                            ' field; Data2 holds the display name.
+                            Dim userDefinedFieldId As Integer = CInt(_dictionaryOfConfiguredAgencies.Item(agencyKey).Data1)
                             Dim studentCount As Integer
                             Dim attendanceRecordCount As Integer
-                            Dim attendanceData As UploadAttendancePayload = StoredProcedures.GetAttendanceDataForSchool(region.SchoolID,
+                            Dim attendanceData As UploadAttendancePayload = StoredProcedures.GetAttendanceDataForSchool(school.SchoolID,
                                                                                                                         providerID,
-                                                                                                                        CInt(agencyNameKey),
-                                                                                                                        agencyID,
+                                                                                                                        CInt(agencyKey),
+                                                                                                                        userDefinedFieldId,
                                                                                                                         _dateStart,
                                                                                                                         _dateEnd,
                                                                                                                         studentCount,
@@ -173,7 +173,7 @@ Friend NotInheritable Class AttendanceUploader
                                 ' row. Every other status shows a message box and logs the same
                                 ' text as an error.
                                 If (response.requestStatusID = 0) Then
-                                    StoredProcedures.WriteEventLog(region.SchoolID, $"Success for {studentCount} persons having {attendanceRecordCount} attendance records at {region.SchoolName} for Agency: {agencyName}.")
+                                    StoredProcedures.WriteEventLog(school.SchoolID, $"Success for {studentCount} persons having {attendanceRecordCount} attendance records at {school.SchoolName} for Agency: {agencyName}.")
                                 Else
                                     ' Provider ID or Password error
                                     Dim userMessageBoxText As String = String.Empty

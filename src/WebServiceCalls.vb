@@ -54,10 +54,10 @@ Friend NotInheritable Class WebServiceCalls
 
         ' This stays Nothing when the request throws, so callers get Nothing back and should check
         ' IsResultAnError.
-        Dim lastReponse As AgencyListResponse = Nothing
+        Dim lastResponse As AgencyListResponse = Nothing
 
         Try
-            lastReponse = Await restService.RequestProviderGroupAgencyList(password)
+            lastResponse = Await restService.RequestProviderGroupAgencyList(password)
         Catch webExcptn As System.Net.WebException
             OutputError(String.Format(ThrownExErr, "WebException", webExcptn.Message, KinderConnectShared.GetInnerExceptionMessage(webExcptn)))
             ' A timeout is recognised only by this exact message text; any other WebException
@@ -68,7 +68,7 @@ Friend NotInheritable Class WebServiceCalls
         Catch excptn As Exception
             OutputError(String.Format(ThrownExErr, "Exception", excptn.Message, KinderConnectShared.GetInnerExceptionMessage(excptn)))
         End Try
-        Return lastReponse
+        Return lastResponse
     End Function
 
     Friend Shared Async Function GetKinderConnectChildID(agencyId As Integer, providerId As Integer, password As String, firstName As String, middleInitial As String, lastName As String, dob As Date) As Task(Of ChildIDResponse)
@@ -98,10 +98,10 @@ Friend NotInheritable Class WebServiceCalls
         _isResultAnError = False
         _isResultTimedOut = False
 
-        Dim lastReponse As UploadAttendanceResponse = Nothing
+        Dim lastResponse As UploadAttendanceResponse = Nothing
 
         Try
-            lastReponse = Await restService.TransmitAttendance(attendList)
+            lastResponse = Await restService.TransmitAttendance(attendList)
         Catch webExcptn As System.Net.WebException
             OutputError(String.Format(ThrownExErr, "WebException", webExcptn.Message, KinderConnectShared.GetInnerExceptionMessage(webExcptn)))
             If webExcptn.Message = TIME_OUT Then
@@ -110,7 +110,7 @@ Friend NotInheritable Class WebServiceCalls
         Catch excptn As Exception
             OutputError(String.Format(ThrownExErr, "Exception", excptn.Message, KinderConnectShared.GetInnerExceptionMessage(excptn)))
         End Try
-        Return lastReponse
+        Return lastResponse
     End Function
 
 End Class

@@ -85,14 +85,14 @@ Friend NotInheritable Class frmAgency
 
         ' New Code to update agencies from centralized db that have become
         ' missing from Kinder Connect Web Services
-        Dim newTracker As String = String.Empty
+        Dim missingAgencyNames As String = String.Empty
         Dim found As Boolean
         ' Saved links whose agency the service no longer returns are re-added with a " <Missing>"
         ' suffix. This keeps them in the list, and they are saved again on close.
-        For Each agencyList As String In DefinedAssociations.Keys
+        For Each agencyKey As String In DefinedAssociations.Keys
             found = False
             For Each agency In _agencyList
-                If agency.AgencyId.ToString = agencyList Then
+                If agency.AgencyId.ToString = agencyKey Then
                     found = True
                     Exit For
                 End If
@@ -101,22 +101,22 @@ Friend NotInheritable Class frmAgency
             If Not found Then
                 ' We still need to add it because it won't be loaded automatically
                 Dim a As New KinderConnectAgency
-                a.AgencyId = Integer.Parse(agencyList)
-                a.AgencyName = DefinedAssociations(agencyList).Data2 &
+                a.AgencyId = Integer.Parse(agencyKey)
+                a.AgencyName = DefinedAssociations(agencyKey).Data2 &
                                " <Missing>"
                 ' It keeps its stored field, so no other agency can take that field while
                 ' this saved link still holds it.
-                a.UserDefinedFieldId = CInt(DefinedAssociations(agencyList).Data1)
+                a.UserDefinedFieldId = CInt(DefinedAssociations(agencyKey).Data1)
                 _agencyList.Add(a)
-                newTracker = newTracker & DefinedAssociations(agencyList).Data2 & ", "
+                missingAgencyNames = missingAgencyNames & DefinedAssociations(agencyKey).Data2 & ", "
             End If
         Next
 
-        If newTracker <> String.Empty Then
+        If missingAgencyNames <> String.Empty Then
             ' For example, "A, B, " becomes "A, B": Trim drops the trailing space, then TrimEnd
             ' drops the comma.
-            newTracker = newTracker.Trim.TrimEnd(","c)
-            MessageBox.Show("Kinder Connect Agencies: """ & newTracker & """ were Not" &
+            missingAgencyNames = missingAgencyNames.Trim.TrimEnd(","c)
+            MessageBox.Show("Kinder Connect Agencies: """ & missingAgencyNames & """ were Not" &
                     " returned by the Kinder Connect system when retrieving all Agencies" &
                     " associated to your password." & vbNewLine & vbNewLine &
                     "This could be a problem because associations to Child User Defined" &

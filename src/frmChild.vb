@@ -231,8 +231,8 @@ Friend NotInheritable Class frmChild
         ' For change tracking in the database we don't want the checkbox manipulation to mark
         ' the IsConfirmed field as dirty so we set it's value back to false whenever we run across
         ' the grid's dirty indication. This way we only detect user typing into the textbox.
-        Dim l As KcPcChild = CType(Grid1.Rows(Grid1.CurrentRow.Index).DataBoundItem, KcPcChild)
-        l.IsConfirmed = False
+        Dim child As KcPcChild = CType(Grid1.Rows(Grid1.CurrentRow.Index).DataBoundItem, KcPcChild)
+        child.IsConfirmed = False
         Grid1.Refresh()
     End Sub
 
@@ -316,7 +316,7 @@ Friend NotInheritable Class frmChild
     Private Sub ProcessResponse(ByVal response As ChildIDResponse)
         Dim s As String
         Dim rw As KcPcChild
-        Dim msg As String
+        Dim caption As String
         Dim foundMatch As Boolean
 
         Const StdReAlert As String = "You may check your settings by returning to the main screen and clicking the <Set Provider IDs> button." & vbCrLf & vbCrLf & _
@@ -373,19 +373,19 @@ Friend NotInheritable Class frmChild
                 Case -10, -4, -3
                     ' Provider Not Valid (The Provider Number or the password was rejected from the Kinder Connect system).
                     ' Send back to user for account validation  
-                    msg = ""
+                    caption = ""
                     If response.requestStatusID = -3 Then
                         s = "The Provider ID " & CStr(_providerId) & " has been rejected as invalid." & vbCrLf + vbCrLf
-                        msg = "Invalid Provider"
+                        caption = "Invalid Provider"
                     ElseIf response.requestStatusID = -4 Then
                         s = "The Provider Password or Provider ID has been rejected as invalid." & vbCrLf + vbCrLf
-                        msg = "Provider Password or ID Failed"
+                        caption = "Provider Password or ID Failed"
                     ElseIf response.requestStatusID = -10 Then
                         s = "The Provider has been rejected as inactive." & vbCrLf + vbCrLf
-                        msg = "Provider Inactive"
+                        caption = "Provider Inactive"
                     End If
                     s = s & StdReAlert
-                    MessageBox.Show(Me, s, msg, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                    MessageBox.Show(Me, s, caption, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     OutputLine(s.Replace(vbCrLf & vbCrLf, vbCrLf), OutStyle.ErrBold)
                     If rw.IsConfirmed Then
                         ' Just in case the child was confirmed before, reset the confirmed value to false and
@@ -426,22 +426,22 @@ Friend NotInheritable Class frmChild
                         Grid1.Refresh()
                     End If
                 Else
-                    msg = String.Empty
+                    caption = String.Empty
                     ' A value of 0 means no ID has been entered. The ID editor also turns a blank
                     ' cell into 0.
                     If (rw.PcKcChildId = 0) Then '----- The current ID is not set at all
-                        msg = "ID Found"
+                        caption = "ID Found"
                         s = "Kinder Connect returned the ID: " + CStr(response.childIDs(0).id) + " for this Child." + vbCrLf + vbCrLf + "Choose Yes to accept this ID or choose No to cancel."
                         OutputLine(s.Replace(vbCrLf & vbCrLf, vbCrLf), OutStyle.InfoBold)
                     Else '+++++ Does not match the user entered ID
-                        msg = "Found ID does not match Entered ID"
+                        caption = "Found ID does not match Entered ID"
                         s = "Kinder Connect returned the ID: " + CStr(response.childIDs(0).id) + " for this Child.  " & _
                             "This does not match the ID that you entered into Zalnevel." + vbCrLf + vbCrLf & _
                             "Choose Yes to update the ID to the one that Kinder Connect returned or choose No to cancel." + vbCrLf + vbCrLf & _
                             "You may want to contact Kinder Connect directly to verify the Child's ID."
                         OutputLine(s.Replace(vbCrLf & vbCrLf, vbCrLf), OutStyle.InfoBold)
                     End If
-                    If MessageBox.Show(Me, s, msg, MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) = Windows.Forms.DialogResult.Yes Then
+                    If MessageBox.Show(Me, s, caption, MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) = Windows.Forms.DialogResult.Yes Then
                         Grid1.BeginEdit(False)
                         rw.IsConfirmed = True
                         _isDirty = True
@@ -555,21 +555,21 @@ Done:
     ' Load the data into the comboboxes that will support a parent / child data relationship that
     ' allows a School\Provider combination record to be linked to an agency.
     Private Function LoadData() As Boolean
-        Dim athy As Dictionary(Of String, ExtrasDataRecord)
+        Dim extrasRecords As Dictionary(Of String, ExtrasDataRecord)
 
         ' Each record gives the agency ID from KeyValue, the UDF ID from Data1 and the name from
         ' Data2. CInt throws if any of these is not numeric.
-        athy = StoredProcedures.GetExtrasDataRecords(RecType.RECTYPE_AGENCY_USER_DEFINED_LINK)
+        extrasRecords = StoredProcedures.GetExtrasDataRecords(RecType.RECTYPE_AGENCY_USER_DEFINED_LINK)
         Me._agencyList = New BindingList(Of KinderConnectAgency)
-        Dim rgy As KinderConnectAgency = Nothing
+        Dim agency As KinderConnectAgency = Nothing
         ' Build list entries
-        For Each k As String In athy.Keys
-            rgy = New KinderConnectAgency
-            rgy.AgencyId = CInt(athy(k).KeyValue)
-            rgy.AgencyName = CStr(athy(k).Data2)
-            rgy.UserDefinedFieldId = CInt(athy(k).Data1)
-            rgy.UdfName = StoredProcedures.GetUdfNameForAgency(rgy.UserDefinedFieldId)
-            _agencyList.Add(rgy)
+        For Each k As String In extrasRecords.Keys
+            agency = New KinderConnectAgency
+            agency.AgencyId = CInt(extrasRecords(k).KeyValue)
+            agency.AgencyName = CStr(extrasRecords(k).Data2)
+            agency.UserDefinedFieldId = CInt(extrasRecords(k).Data1)
+            agency.UdfName = StoredProcedures.GetUdfNameForAgency(agency.UserDefinedFieldId)
+            _agencyList.Add(agency)
         Next
 
         If _agencyList.Count < 1 Then
@@ -589,17 +589,17 @@ Done:
 
         ' Only schools that have a provider-link record keyed by their SchoolID string are listed.
         ' Data1 of that record is the provider ID.
-        athy = StoredProcedures.GetExtrasDataRecords(RecType.RECTYPE_SCHOOL_PROVIDER_ID_LINK)
+        extrasRecords = StoredProcedures.GetExtrasDataRecords(RecType.RECTYPE_SCHOOL_PROVIDER_ID_LINK)
         Me._schoolsList = New BindingList(Of RegionSchool)
 
         ' Filter down to all schools that have been linked to a Provider ID
         For Each r As RegionSchool In RegionSchoolList
-            If athy.ContainsKey(r.SchoolID.ToString) Then
-                Dim rgs As New RegionSchool
-                rgs.SchoolID = r.SchoolID
-                rgs.SchoolName = r.SchoolName
-                rgs.SchoolProviderID = CInt(athy(r.SchoolID.ToString).Data1)
-                _schoolsList.Add(rgs)
+            If extrasRecords.ContainsKey(r.SchoolID.ToString) Then
+                Dim school As New RegionSchool
+                school.SchoolID = r.SchoolID
+                school.SchoolName = r.SchoolName
+                school.SchoolProviderID = CInt(extrasRecords(r.SchoolID.ToString).Data1)
+                _schoolsList.Add(school)
             End If
         Next
 

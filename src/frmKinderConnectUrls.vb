@@ -13,7 +13,7 @@ Public Class frmKinderConnectUrls
     Private providerExtraDataRecord As ExtrasDataRecord
     Private serviceExtraDataRecord As ExtrasDataRecord
     Private originalValue As String
-    Private isClearConfirmd As Boolean
+    Private isClearConfirmed As Boolean
 
     Private provider As String
     Private service As String
@@ -142,17 +142,17 @@ Public Class frmKinderConnectUrls
     Private Function ConfirmValueCleared(uiTextBox As TextBox) As Boolean
         ' Once any clear is confirmed, later calls return True without asking, including for the
         ' other box and later Exit clicks.
-        If isClearConfirmd Then
+        If isClearConfirmed Then
             Return True
         End If
 
         If Not String.IsNullOrEmpty(uiTextBox.Tag.ToString()) AndAlso String.IsNullOrEmpty(uiTextBox.Text) Then
             If MessageBox.Show(Me, "You have cleared a value, is this really what you want", "Save", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.No Then
                 uiTextBox.Focus()
-                isClearConfirmd = False
+                isClearConfirmed = False
                 Return False
             End If
-            isClearConfirmd = True
+            isClearConfirmed = True
         End If
 
         Return True

@@ -51,19 +51,15 @@ Friend NotInheritable Class frmMain
 
         _connString = cmdArgs(1)
 
-        Dim _intUserId As Integer
-        If Not Integer.TryParse(cmdArgs(2), _intUserId) Then
+        If Not Integer.TryParse(cmdArgs(2), _userId) Then
             _globalClose = True
             Return
         End If
-        _userId = _intUserId
 
-        Dim _intSchoolId As Integer
-        If Not Integer.TryParse(cmdArgs(3), _intSchoolId) Then
+        If Not Integer.TryParse(cmdArgs(3), _schoolId) Then
             _globalClose = True
             Return
         End If
-        _schoolId = _intSchoolId
 
     End Sub
 
@@ -82,7 +78,7 @@ Friend NotInheritable Class frmMain
     ''' The order matters. The connection string must be set before the version check and the stored
     ''' procedure calls, and every failure closes the form.
     ''' </summary>
-    Private Sub frmMain1_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmMain_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
 
         'There was a probelm with the command line data
         If _globalClose Then
@@ -175,9 +171,9 @@ Friend NotInheritable Class frmMain
 
     Private Sub btnSelectSchool_Click(sender As Object, e As EventArgs) Handles btnSelectSchool.Click
 
-        Using x As New frmRegionsSchools(FrmRegionsSchoolsMode.ChooseSchools)
-            x.ShowDialog(Me)
-            If x.DialogResult = Windows.Forms.DialogResult.OK Then
+        Using chooseSchools As New frmRegionsSchools(FrmRegionsSchoolsMode.ChooseSchools)
+            chooseSchools.ShowDialog(Me)
+            If chooseSchools.DialogResult = Windows.Forms.DialogResult.OK Then
                 lblCurrentlySelected.Text = String.Empty
                 txtInfo.Text = String.Empty
 
@@ -188,9 +184,9 @@ Friend NotInheritable Class frmMain
                 Dim sOut As String
                 Dim crlf As String = ControlChars.NewLine & "    "
 
-                For Each _rs As RegionSchool In RegionSchoolList
+                For Each school As RegionSchool In RegionSchoolList
 
-                    If _rs.Selected = True Then
+                    If school.Selected = True Then
                         _countOfSchoolsToProcess += 1
                         sOut = String.Empty
 
@@ -202,35 +198,35 @@ Friend NotInheritable Class frmMain
                         ' followed by 70 dashes. A blank line comes before every block after the
                         ' first.
                         sOut = sOut & "(" & _countOfSchoolsToProcess & ") " & New String("-"c, 70)
-                        sOut = sOut & crlf & _rs.SchoolName
+                        sOut = sOut & crlf & school.SchoolName
 
-                        If _rs.SchoolCode <> String.Empty Then
-                            sOut = sOut & crlf & "School Code: " & _rs.SchoolCode
+                        If school.SchoolCode <> String.Empty Then
+                            sOut = sOut & crlf & "School Code: " & school.SchoolCode
                         End If
 
                         ' A school with provider ID 0 is still counted and shown, with "<missing>"
                         ' in place of the ID.
-                        If _rs.SchoolProviderID = 0 Then
+                        If school.SchoolProviderID = 0 Then
                             sOut = sOut & crlf & "Provider ID: <missing>"
                         Else
-                            sOut = sOut & crlf & "Provider ID: " & _rs.SchoolProviderID
+                            sOut = sOut & crlf & "Provider ID: " & school.SchoolProviderID
                         End If
 
-                        If _rs.Address1 <> String.Empty Then
-                            sOut = sOut & crlf & "Address: " & _rs.Address1
+                        If school.Address1 <> String.Empty Then
+                            sOut = sOut & crlf & "Address: " & school.Address1
                         End If
 
-                        sText = FormatPhoneNumber(_rs.AreaCode1, _rs.PhoneNumber1)
+                        sText = FormatPhoneNumber(school.AreaCode1, school.PhoneNumber1)
                         If sText <> String.Empty Then
                             sOut = sOut & crlf & "Phone 1: " & sText
                         End If
 
-                        sText = FormatPhoneNumber(_rs.AreaCode2, _rs.PhoneNumber2)
+                        sText = FormatPhoneNumber(school.AreaCode2, school.PhoneNumber2)
                         If sText <> String.Empty Then
                             sOut = sOut & crlf & "Phone 2: " & sText
                         End If
 
-                        sText = FormatPhoneNumber(_rs.AreaCodeFax, _rs.FaxNumber)
+                        sText = FormatPhoneNumber(school.AreaCodeFax, school.FaxNumber)
                         If sText <> String.Empty Then
                             sOut = sOut & crlf & "Fax: " & sText
                         End If
@@ -274,7 +270,7 @@ Friend NotInheritable Class frmMain
         ' Each of the three maps must have at least one record before an upload can start.
         Dim ecdAgencyMap As Dictionary(Of String, ExtrasDataRecord)
         Dim ecdProviderMap As Dictionary(Of String, ExtrasDataRecord)
-        Dim ecdSchoolProviderMap As Dictionary(Of String, ExtrasDataRecord)
+        Dim ecdAgencySchoolMap As Dictionary(Of String, ExtrasDataRecord)
 
         ' The Agency-User mapping (holds the Agency name, Id, and list of allowed Order IDs) must exist
         ecdAgencyMap = StoredProcedures.GetExtrasDataRecords(RecType.RECTYPE_AGENCY_USER_DEFINED_LINK)
@@ -291,8 +287,8 @@ Friend NotInheritable Class frmMain
         End If
 
         ' The School-Agency mapping must exist
-        ecdSchoolProviderMap = StoredProcedures.GetExtrasDataRecords(RecType.RECTYPE_AGENCY_SCHOOL_LINK)
-        If ecdSchoolProviderMap.Count < 1 Then
+        ecdAgencySchoolMap = StoredProcedures.GetExtrasDataRecords(RecType.RECTYPE_AGENCY_SCHOOL_LINK)
+        If ecdAgencySchoolMap.Count < 1 Then
             MessageBox.Show("You must first configure your School-Agency associations by using the ""Set School-Agency Associations"" function.", "Configuration is Incomplete", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Return
         End If
@@ -343,7 +339,7 @@ Friend NotInheritable Class frmMain
             ProgressBar1.MarqueeAnimationSpeed = 30
             ProgressBar1.Style = ProgressBarStyle.Marquee
 
-            Dim au As New AttendanceUploader(Me, password, _dateStart, _dateEnd, ecdProviderMap, ecdSchoolProviderMap, ecdAgencyMap)
+            Dim au As New AttendanceUploader(Me, password, _dateStart, _dateEnd, ecdProviderMap, ecdAgencySchoolMap, ecdAgencyMap)
 
             AddHandler au.AllDone, AddressOf OnProcessingDone
             au.StartUploading()
@@ -450,8 +446,8 @@ Friend NotInheritable Class frmMain
     Private Sub btnAgencies_Click(sender As Object, e As EventArgs) Handles btnAgencies.Click
 
         Try
-            Using crs As New frmAgency
-                crs.ShowDialog(Me)
+            Using agencies As New frmAgency
+                agencies.ShowDialog(Me)
             End Using
         Catch ex As Exception
             MessageBox.Show(ex.Message)
@@ -537,8 +533,8 @@ Friend NotInheritable Class frmMain
 
     Private Sub btnURLs_Click(sender As Object, e As EventArgs) Handles btnURLs.Click
 
-        Using caa As New frmKinderConnectUrls(_schoolId)
-            caa.ShowDialog(Me)
+        Using urls As New frmKinderConnectUrls(_schoolId)
+            urls.ShowDialog(Me)
 
         End Using
 

@@ -7,7 +7,7 @@ Friend NotInheritable Class frmRegionsSchools
     Private _isLoading As Boolean
     Private _isClosing As Boolean
     Private _isCheckingAll As Boolean = True
-    Private _SchooldListForChooseSchool As BindingList(Of RegionSchool)
+    Private _schoolListForChooseSchool As BindingList(Of RegionSchool)
 
     Public Sub New(ByVal mode As KinderConnectShared.FrmRegionsSchoolsMode)
         InitializeComponent()
@@ -262,14 +262,14 @@ Friend NotInheritable Class frmRegionsSchools
                     _originalSelectedSchools.Add(school.SchoolID)
                 End If
             Next
-            _SchooldListForChooseSchool = New BindingList(Of RegionSchool)
-            For Each region As RegionSchool In KinderConnectShared.RegionSchoolList
+            _schoolListForChooseSchool = New BindingList(Of RegionSchool)
+            For Each school As RegionSchool In KinderConnectShared.RegionSchoolList
                 ' Only schools with a SchoolProviderID above 0 can be chosen.
-                If region.SchoolProviderID > 0 Then
-                    Me._SchooldListForChooseSchool.Add(region)
+                If school.SchoolProviderID > 0 Then
+                    Me._schoolListForChooseSchool.Add(school)
                 End If
             Next
-            bs.DataSource = Me._SchooldListForChooseSchool
+            bs.DataSource = Me._schoolListForChooseSchool
 
             Me.Grid1.DataSource = bs
             Me.Grid1.Columns("colSchoolProviderID").Visible = False
@@ -332,8 +332,8 @@ Friend NotInheritable Class frmRegionsSchools
 
         ' Touches only the listed schools; those without a provider ID keep their flag.
         ' RefreshEdit makes a checkbox cell in edit mode show the new value.
-        For Each region As RegionSchool In _SchooldListForChooseSchool
-            region.Selected = state
+        For Each school As RegionSchool In _schoolListForChooseSchool
+            school.Selected = state
         Next
         Grid1.RefreshEdit()
         Grid1.Refresh()
@@ -343,8 +343,8 @@ Friend NotInheritable Class frmRegionsSchools
     ''' Returns True for an empty list, so chkAll starts checked when no school has a provider ID.
     ''' </summary>
     Private Function AreAllSelected() As Boolean
-        For Each region As RegionSchool In _SchooldListForChooseSchool
-            If Not region.Selected Then Return False
+        For Each school As RegionSchool In _schoolListForChooseSchool
+            If Not school.Selected Then Return False
         Next
         Return True
     End Function
