@@ -173,7 +173,7 @@ Friend NotInheritable Class AttendanceUploader
                                 ' row. Every other status shows a message box and logs the same
                                 ' text as an error.
                                 If (response.requestStatusID = 0) Then
-                                    StoredProcedures.WriteEventLog(school.SchoolID, $"Success for {studentCount} persons having {attendanceRecordCount} attendance records at {school.SchoolName} for Agency: {agencyName}.")
+                                    StoredProcedures.WriteEventLog(school.SchoolID, String.Format(EVENT_LOG_FORMAT, studentCount, attendanceRecordCount, school.SchoolName, agencyName))
                                 Else
                                     ' Provider ID or Password error
                                     Dim userMessageBoxText As String = String.Empty

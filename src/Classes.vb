@@ -505,7 +505,7 @@ Friend NotInheritable Class KcPcChild
         End Get
     End Property
 
-    Private _pcDob As DateTime = New DateTime(1900, 1, 1)
+    Private _pcDob As DateTime = Constants.NullDate
 
     Public Property PcDob() As DateTime
         Get

@@ -26,8 +26,7 @@ Public NotInheritable Class Constants
     Public Const TexasApiProd As String = "https://childcare.twc.texas.gov/vendorapi/api/v3"
 
     ''' <summary>
-    ''' This stands for "no date". DatabaseHelper.NullableDate returns the same literal for Nothing
-    ''' and DBNull, so keep the two in step.
+    ''' This stands for "no date". DatabaseHelper.NullableDate returns it for Nothing and DBNull.
     ''' </summary>
     Public Const NullDate As DateTime = #1/1/1900#
 

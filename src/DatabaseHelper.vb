@@ -69,10 +69,9 @@ Public NotInheritable Class DatabaseHelper
 
     Friend Shared Function NullableDate(ByVal value As Object) As Date
         If value Is Nothing Then
-            ' This is the same date as Constants.NullDate.
-            Return #1/1/1900#
+            Return Constants.NullDate
         ElseIf value Is System.DBNull.Value Then
-            Return #1/1/1900#
+            Return Constants.NullDate
         Else
             Return CDate(value)
         End If

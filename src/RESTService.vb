@@ -38,7 +38,7 @@ Public Class RESTService
         ' An unmapped URL leaves stateCode as Nothing, so the key without a suffix is used.
         Constants.StateMappings.TryGetValue(KinderConnectServiceUrl, stateCode)
 
-        Dim key As String = "AWS_CREDENTIALS_ENCRYPTED" & If(String.IsNullOrEmpty(stateCode), "", "_" & stateCode)
+        Dim key As String = Constants.AWS_CREDENTIALS_ENCRYPTED & If(String.IsNullOrEmpty(stateCode), "", "_" & stateCode)
         Dim record As ExtrasDataRecord = Nothing
         If records.TryGetValue(key, record) = False Then
             Throw New InvalidOperationException("Unable to find AWS credentials in the database.")
@@ -104,7 +104,7 @@ Public Class RESTService
 
             Dim authURL As String = Nothing
             ' This endpoint is used when the service URL has no entry in AuthURLs.
-            If Not Constants.AuthURLs.TryGetValue(KinderConnectServiceUrl, authURL) Then authURL = "https://cteccontractors.auth.us-west-1.amazoncognito.com/oauth2/token"
+            If Not Constants.AuthURLs.TryGetValue(KinderConnectServiceUrl, authURL) Then authURL = Constants.uatAuthURL
 
             Dim request As New HttpRequestMessage(HttpMethod.Post, authURL)
             request.Headers.Authorization = New AuthenticationHeaderValue("Basic", awsSecret)

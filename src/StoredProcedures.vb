@@ -129,7 +129,7 @@ Friend Shared Sub SaveKinderConnectPassword()
 				'Add password
 				If KinderConnectPassword.PK = -1 AndAlso KinderConnectPassword.PasswordValue <> String.Empty Then
 					DAL.Query = "G_ExtrasData_InsertRecord"
-					DAL.AddParameter("@ExtraID", 1)
+					DAL.AddParameter("@ExtraID", EXTRA_ID)
 					DAL.AddParameter("@RecordType", RecType.RECTYPE_COMPANY_PASSWORD)
 					DAL.AddParameter("@SchoolID", -1) 'Not applicable
 					DAL.AddParameter("@KeyValue", -1) 'Not applicable
@@ -144,7 +144,7 @@ Friend Shared Sub SaveKinderConnectPassword()
 				ElseIf KinderConnectPassword.PK <> -1 AndAlso KinderConnectPassword.PasswordValue <> KinderConnectPassword.AsLoadedPassword Then
 					DAL.Query = "G_ExtrasData_UpdateRecord"
 					DAL.AddParameter("@ExtraDataID", KinderConnectPassword.PK)
-					DAL.AddParameter("@ExtraID", 1)
+					DAL.AddParameter("@ExtraID", EXTRA_ID)
 					DAL.AddParameter("@RecordType", RecType.RECTYPE_COMPANY_PASSWORD)
 					DAL.AddParameter("@SchoolID", -1) 'Not applicable
 					DAL.AddParameter("@KeyValue", -1) 'Not applicable
@@ -220,7 +220,7 @@ Friend Shared Function GetExtrasDataRecords(ByVal recordTypeFilter As RecType) A
 	Using DAL As New SqlDataAccessLayer
 		DAL.CreateConnection(DatabaseHelper.GetConnectionString())
 		DAL.Query = "G_ExtrasData_GetInfoByExtraId"
-		DAL.AddParameter("@ExtraID", 1)
+		DAL.AddParameter("@ExtraID", EXTRA_ID)
 		Using tbl As DataTable = DAL.ExecuteDataTable
 			If tbl IsNot Nothing Then
 				For i As Integer = 0 To tbl.Rows.Count - 1
@@ -278,7 +278,7 @@ Friend Shared Sub SaveAgencyUserDefinedLinkRecords(agencyList As BindingList(Of 
 						'Add
 						If agencyUserDefinedField.PK = -1 AndAlso agencyUserDefinedField.UserDefinedFieldId <> -1 Then
 							DAL.Query = "G_ExtrasData_InsertRecord"
-							DAL.AddParameter("@ExtraID", 1)
+							DAL.AddParameter("@ExtraID", EXTRA_ID)
 							DAL.AddParameter("@RecordType", RecType.RECTYPE_AGENCY_USER_DEFINED_LINK)
 							DAL.AddParameter("@SchoolID", -1) 'Not applicable
 							DAL.AddParameter("@KeyValue", agencyUserDefinedField.AgencyId.ToString)
@@ -295,7 +295,7 @@ Friend Shared Sub SaveAgencyUserDefinedLinkRecords(agencyList As BindingList(Of 
 								'Update
 								DAL.Query = "G_ExtrasData_UpdateRecord"
 								DAL.AddParameter("@ExtraDataID", agencyUserDefinedField.PK)
-								DAL.AddParameter("@ExtraID", 1)
+								DAL.AddParameter("@ExtraID", EXTRA_ID)
 								DAL.AddParameter("@RecordType", RecType.RECTYPE_AGENCY_USER_DEFINED_LINK)
 								DAL.AddParameter("@SchoolID", -1) 'Not applicable
 								DAL.AddParameter("@KeyValue", agencyUserDefinedField.AgencyId.ToString)
@@ -340,7 +340,7 @@ Friend Shared Sub SaveSchoolProviderIdLinkRecords(regionSchoolList As BindingLis
 					'Add
 					If schoolProvider.PK = -1 AndAlso schoolProvider.SchoolProviderID <> 0 Then
 						DAL.Query = "G_ExtrasData_InsertRecord"
-						DAL.AddParameter("@ExtraID", 1)
+						DAL.AddParameter("@ExtraID", EXTRA_ID)
 						DAL.AddParameter("@RecordType", RecType.RECTYPE_SCHOOL_PROVIDER_ID_LINK)
 						DAL.AddParameter("@SchoolID", schoolProvider.SchoolID)
 						DAL.AddParameter("@KeyValue", schoolProvider.SchoolID)
@@ -354,7 +354,7 @@ Friend Shared Sub SaveSchoolProviderIdLinkRecords(regionSchoolList As BindingLis
 					ElseIf schoolProvider.PK <> -1 AndAlso schoolProvider.SchoolProviderID <> schoolProvider.AsLoadedschoolProviderID Then
 						DAL.Query = "G_ExtrasData_UpdateRecord"
 						DAL.AddParameter("@ExtraDataID", schoolProvider.PK)
-						DAL.AddParameter("@ExtraID", 1)
+						DAL.AddParameter("@ExtraID", EXTRA_ID)
 						DAL.AddParameter("@RecordType", RecType.RECTYPE_SCHOOL_PROVIDER_ID_LINK)
 						DAL.AddParameter("@SchoolID", schoolProvider.SchoolID)
 						DAL.AddParameter("@KeyValue", schoolProvider.SchoolID)
@@ -401,7 +401,7 @@ Friend Shared Sub SaveChildIdIsConfirmedRecords(schoolID As Integer, agencyID As
 				For Each child As KcPcChild In childRecords
 					If child.IsConfirmed = True Then
 						DAL.Query = "G_ExtrasData_InsertRecord"
-						DAL.AddParameter("@ExtraID", 1)
+						DAL.AddParameter("@ExtraID", EXTRA_ID)
 						DAL.AddParameter("@RecordType", RecType.RECTYPE_KC_CHILD_ID_CONFIRMED)
 						DAL.AddParameter("@SchoolID", schoolID)
 						' The key joins person, agency and school IDs with "_". For example,
@@ -491,7 +491,7 @@ Friend Shared Sub SaveAgencySchoolLinkRecords(ByVal schoolID As Integer, ByVal a
 			'add place holder records for each selected agency
 			For Each id As Integer In agencyIDs
 				DAL.Query = "G_ExtrasData_InsertRecord"
-				DAL.AddParameter("@ExtraID", 1)
+				DAL.AddParameter("@ExtraID", EXTRA_ID)
 				DAL.AddParameter("@RecordType", RecType.RECTYPE_AGENCY_SCHOOL_LINK)
 				DAL.AddParameter("@SchoolID", schoolID)
 				'KeyValue: School ID + "_" + Agency ID
@@ -517,7 +517,7 @@ Friend Shared Sub SaveKinderConnectUrl(urlRecord As ExtrasDataRecord, schoolID A
 			DAL.CreateConnection(DatabaseHelper.GetConnectionString())
 			DAL.Query = "G_ExtrasData_UpdateRecord"
 			DAL.AddParameter("@ExtraDataID", urlRecord.ExtrasDataId_Pk)
-			DAL.AddParameter("@ExtraID", 1)
+			DAL.AddParameter("@ExtraID", EXTRA_ID)
 			DAL.AddParameter("@RecordType", urlRecord.RecordType)
 			DAL.AddParameter("@SchoolID", schoolID)
 			DAL.AddParameter("@KeyValue", urlRecord.KeyValue)
@@ -529,7 +529,7 @@ Friend Shared Sub SaveKinderConnectUrl(urlRecord As ExtrasDataRecord, schoolID A
 		Using DAL As New SqlDataAccessLayer
 			DAL.CreateConnection(DatabaseHelper.GetConnectionString())
 			DAL.Query = "G_ExtrasData_InsertRecord"
-			DAL.AddParameter("@ExtraID", 1)
+			DAL.AddParameter("@ExtraID", EXTRA_ID)
 			DAL.AddParameter("@RecordType", urlRecord.RecordType)
 			DAL.AddParameter("@SchoolID", schoolID)
 			DAL.AddParameter("@KeyValue", urlRecord.KeyValue)
@@ -704,7 +704,7 @@ Friend Shared Function GetAttendanceDataForSchool(ByVal schoolId As Integer, pro
 
 							Dim payloadRecord As New UploadAttendancePayloadItem()
 							payloadRecord.ChildID = ChildId
-							payloadRecord.AttendanceType = "TimeInOut"
+							payloadRecord.AttendanceType = Constants.AttendanceType.TimeInOut
 							payloadRecord.AttendanceDate = punchInDate.ToString("yyyy-MM-dd")
 							payloadRecord.TimeIn = punchInTime
 							payloadRecord.TimeOut = punchOutTime
@@ -723,7 +723,7 @@ Friend Shared Function GetAttendanceDataForSchool(ByVal schoolId As Integer, pro
 
 							Dim payloadRecord As New UploadAttendancePayloadItem()
 							payloadRecord.ChildID = ChildId
-							payloadRecord.AttendanceType = "TimeInOut"
+							payloadRecord.AttendanceType = Constants.AttendanceType.TimeInOut
 							payloadRecord.AttendanceDate = punchInDate.ToString("yyyy-MM-dd")
 							payloadRecord.TimeIn = punchInTime
 							payloadRecord.TimeOut = "23:59:00"
@@ -735,7 +735,7 @@ Friend Shared Function GetAttendanceDataForSchool(ByVal schoolId As Integer, pro
 							'Add a second record
 							Dim payloadRecordTwo As New UploadAttendancePayloadItem()
 							payloadRecordTwo.ChildID = ChildId
-							payloadRecordTwo.AttendanceType = "TimeInOut"
+							payloadRecordTwo.AttendanceType = Constants.AttendanceType.TimeInOut
 							payloadRecordTwo.AttendanceDate = punchOutDate.ToString("yyyy-MM-dd")
 							payloadRecordTwo.TimeIn = "00:00:00"
 							payloadRecordTwo.TimeOut = punchOutTime
@@ -754,7 +754,7 @@ Friend Shared Function GetAttendanceDataForSchool(ByVal schoolId As Integer, pro
 
 							Dim payloadRecord As New UploadAttendancePayloadItem()
 							payloadRecord.ChildID = ChildId
-							payloadRecord.AttendanceType = "TimeInOut"
+							payloadRecord.AttendanceType = Constants.AttendanceType.TimeInOut
 							payloadRecord.AttendanceDate = punchInDate.ToString("yyyy-MM-dd")
 							payloadRecord.TimeIn = punchInTime
 							payloadRecord.TimeOut = "23:59:00"
@@ -770,7 +770,7 @@ Friend Shared Function GetAttendanceDataForSchool(ByVal schoolId As Integer, pro
 
 							Dim payloadRecord As New UploadAttendancePayloadItem()
 							payloadRecord.ChildID = ChildId
-							payloadRecord.AttendanceType = "TimeInOut"
+							payloadRecord.AttendanceType = Constants.AttendanceType.TimeInOut
 							payloadRecord.AttendanceDate = punchOutDate.ToString("yyyy-MM-dd")
 							payloadRecord.TimeIn = "00:00:00"
 							payloadRecord.TimeOut = punchOutTime

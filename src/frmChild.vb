@@ -136,8 +136,7 @@ Friend NotInheritable Class frmChild
             ' then the potential redraw-issue where the load event can trigger a grid resize that leads to
             ' grid redraw flicker
             Grid1.Focus()
-            ' Cell 8 is the editable Kinder Connect ID column.
-            Grid1.Rows(0).Cells(8).Selected = True
+            Grid1.Rows(0).Cells(colPcKcChildId.Index).Selected = True
             Grid1.Refresh()
         End If
     End Sub
@@ -167,14 +166,13 @@ Friend NotInheritable Class frmChild
         ' Do not allow altering the first column nor the hide-able columns
         If _isLoadingComboBoxes OrElse _isLoadingGrid Then Exit Sub
 
-        ' Columns 6, 7, 9 and 10 are hidden, so the visible columns are 4, 5, 8 and 11, and arrow
-        ' keys step over hidden ones. Each move below lands on column 8, the Kinder Connect ID.
-        ' These indexes follow the AddRange order in the designer, so reordering columns breaks
-        ' them.
+        ' The visible columns are the name, the date of birth, the Kinder Connect ID and the
+        ' confirmed box, and arrow keys step over hidden ones. Each move below lands on the Kinder
+        ' Connect ID.
         Select Case Me.Grid1.CurrentCellAddress.X
-            Case 4 : SendKeys.Send("{Right 2}")
-            Case 5 : SendKeys.Send("{Right 1}")
-            Case 11 : SendKeys.Send("{Left 1}")
+            Case colFullName.Index : SendKeys.Send("{Right 2}")
+            Case colPcDob.Index : SendKeys.Send("{Right 1}")
+            Case colIsConfirmed.Index : SendKeys.Send("{Left 1}")
         End Select
 
     End Sub
@@ -182,7 +180,7 @@ Friend NotInheritable Class frmChild
     Private Sub Grid1_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles Grid1.KeyDown
         ' Tab from the ID column commits the edit and jumps to Confirm instead of moving on to the
         ' read-only checkbox.
-        If Me.Grid1.Rows.Count > 0 AndAlso Me.Grid1.CurrentCell.ColumnIndex = 8 Then
+        If Me.Grid1.Rows.Count > 0 AndAlso Me.Grid1.CurrentCell.ColumnIndex = colPcKcChildId.Index Then
             Select Case e.KeyCode
                 Case Keys.Tab
                     e.Handled = True
@@ -195,12 +193,12 @@ Friend NotInheritable Class frmChild
     Private Sub Grid1_CellValueChanged(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles Grid1.CellValueChanged
         If _isLoadingComboBoxes OrElse _isLoadingGrid Then Exit Sub
         ' Only edits in the ID column mark the list for saving.
-        If Me.Grid1.Rows.Count > 0 AndAlso Me.Grid1.CurrentCell.ColumnIndex = 8 Then _isDirty = True
+        If Me.Grid1.Rows.Count > 0 AndAlso Me.Grid1.CurrentCell.ColumnIndex = colPcKcChildId.Index Then _isDirty = True
     End Sub
 
     Private Sub Grid1_EditingControlShowing(ByVal sender As Object, ByVal e As DataGridViewEditingControlShowingEventArgs) Handles Grid1.EditingControlShowing
         ' The handlers below restrict the ID cell to digits and never leave it empty.
-        If Me.Grid1.CurrentCell.ColumnIndex = 8 Then
+        If Me.Grid1.CurrentCell.ColumnIndex = colPcKcChildId.Index Then
             Dim tb As DataGridViewTextBoxEditingControl = CType(e.Control, DataGridViewTextBoxEditingControl)
             ' The grid reuses its editing control, so the handlers of an earlier edit come off first.
             RemoveHandler tb.KeyPress, AddressOf My_KeyPress
@@ -254,7 +252,7 @@ Friend NotInheritable Class frmChild
 
         ' A date of 1 Jan 1900 is treated as "no date of birth". The request is not sent without a
         ' real date.
-        If rw.PcDob = New Date(1900, 1, 1) Then
+        If rw.PcDob = Constants.NullDate Then
             MessageBox.Show(Me, "The Child's record in Zalnevel must have a date of birth.", _
                             "Unable to Test", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Me.Grid1.Focus()

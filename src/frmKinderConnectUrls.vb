@@ -52,10 +52,10 @@ Public Class frmKinderConnectUrls
         cmbSelectState.Items.Add("Texas")
 
         ' Load Provider Url.
-        providerExtraDataRecord = LoadValueFromExtrasData(RecType.RECTYPE_KC_PROVIDER_URL, "-2", txtProviderUrl)
+        providerExtraDataRecord = LoadValueFromExtrasData(RecType.RECTYPE_KC_PROVIDER_URL, PROVIDER_URL_KEYVALUE, txtProviderUrl)
 
         ' Load Service Url.
-        serviceExtraDataRecord = LoadValueFromExtrasData(RecType.RECTYPE_KC_SERVICE_URL, "-3", txtServiceUrl)
+        serviceExtraDataRecord = LoadValueFromExtrasData(RecType.RECTYPE_KC_SERVICE_URL, SERVICE_URL_KEYVALUE, txtServiceUrl)
 
         ' Capture the state of the data.
         originalValue = GetDataStateString()
@@ -93,7 +93,7 @@ Public Class frmKinderConnectUrls
     Private Function NewExtrasDataUrlRecord(recordToLoad As RecType, keyValue As String) As ExtrasDataRecord
         Dim extrasDataRecord As New ExtrasDataRecord
         extrasDataRecord.ExtrasDataId_Pk = 0
-        extrasDataRecord.ExtraID = 1
+        extrasDataRecord.ExtraID = EXTRA_ID
         extrasDataRecord.RecordType = CByte(recordToLoad)
         extrasDataRecord.SchoolId = schoolId
         extrasDataRecord.KeyValue = keyValue
@@ -192,8 +192,8 @@ Public Class frmKinderConnectUrls
 
     Private Sub cmbSelectState_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbSelectState.SelectedIndexChanged
         If cmbSelectState.Text = "New York" Then
-            txtProviderUrl.Text = "https://www.ccta-newyork.com/Provider"
-            txtServiceUrl.Text = "https://ccta-newyork.com/vendorapi/api/v3"
+            txtProviderUrl.Text = Constants.NewYorkProviderProd
+            txtServiceUrl.Text = Constants.NewYorkApiProd
 
             ' The overwrite warning appears only when the saved values were custom, since only
             ' then is the label visible.
@@ -203,8 +203,8 @@ Public Class frmKinderConnectUrls
         End If
 
         If cmbSelectState.Text = "Missouri" Then
-            txtProviderUrl.Text = "https://ccbis.mo.gov/KinderConnect"
-            txtServiceUrl.Text = "https://ccbis.mo.gov/api/vendor/api/v3"
+            txtProviderUrl.Text = Constants.MissouriProviderProd
+            txtServiceUrl.Text = Constants.MissouriApiProd
 
             If lblCustomValues.Visible = True Then
                 lblCustomValues.Text = CustomValuesOverwriteMsg
@@ -212,8 +212,8 @@ Public Class frmKinderConnectUrls
         End If
 
         If cmbSelectState.Text = "Louisiana" Then
-            txtProviderUrl.Text = "https://ldoecc.com/kinderconnect/"
-            txtServiceUrl.Text = "https://ldoecc.com/vendorapi/api/v3"
+            txtProviderUrl.Text = Constants.LouisianaProviderProd
+            txtServiceUrl.Text = Constants.LouisianaApiProd
 
             If lblCustomValues.Visible = True Then
                 lblCustomValues.Text = CustomValuesOverwriteMsg
@@ -221,8 +221,8 @@ Public Class frmKinderConnectUrls
         End If
 
         If cmbSelectState.Text = "Arizona" Then
-            txtProviderUrl.Text = "https://azcces.com/kinderconnect/"
-            txtServiceUrl.Text = "https://azcces.com/vendorapi/api/v3"
+            txtProviderUrl.Text = Constants.ArizonaProviderProd
+            txtServiceUrl.Text = Constants.ArizonaApiProd
 
             If lblCustomValues.Visible = True Then
                 lblCustomValues.Text = CustomValuesOverwriteMsg
@@ -230,8 +230,8 @@ Public Class frmKinderConnectUrls
         End If
 
         If cmbSelectState.Text = "Texas" Then
-            txtProviderUrl.Text = "https://childcare.twc.texas.gov/KinderConnect"
-            txtServiceUrl.Text = "https://childcare.twc.texas.gov/vendorapi/api/v3"
+            txtProviderUrl.Text = Constants.TexasProviderProd
+            txtServiceUrl.Text = Constants.TexasApiProd
 
             If lblCustomValues.Visible = True Then
                 lblCustomValues.Text = CustomValuesOverwriteMsg
@@ -255,32 +255,32 @@ Public Class frmKinderConnectUrls
 
         ' Both URLs must match a state exactly, including case and trailing slash. Otherwise no
         ' state is selected.
-        If providerExtraDataRecord.Data1 = "https://www.ccta-newyork.com/Provider" AndAlso
-            serviceExtraDataRecord.Data1 = "https://ccta-newyork.com/vendorapi/api/v3" Then
+        If providerExtraDataRecord.Data1 = Constants.NewYorkProviderProd AndAlso
+            serviceExtraDataRecord.Data1 = Constants.NewYorkApiProd Then
 
             cmbSelectState.SelectedIndex = 0
         End If
 
-        If providerExtraDataRecord.Data1 = "https://ccbis.mo.gov/KinderConnect" AndAlso
-            serviceExtraDataRecord.Data1 = "https://ccbis.mo.gov/api/vendor/api/v3" Then
+        If providerExtraDataRecord.Data1 = Constants.MissouriProviderProd AndAlso
+            serviceExtraDataRecord.Data1 = Constants.MissouriApiProd Then
 
             cmbSelectState.SelectedIndex = 1
         End If
 
-        If providerExtraDataRecord.Data1 = "https://ldoecc.com/kinderconnect/" AndAlso
-            serviceExtraDataRecord.Data1 = "https://ldoecc.com/vendorapi/api/v3" Then
+        If providerExtraDataRecord.Data1 = Constants.LouisianaProviderProd AndAlso
+            serviceExtraDataRecord.Data1 = Constants.LouisianaApiProd Then
 
             cmbSelectState.SelectedIndex = 2
         End If
 
-        If providerExtraDataRecord.Data1 = "https://azcces.com/kinderconnect/" AndAlso
-            serviceExtraDataRecord.Data1 = "https://azcces.com/vendorapi/api/v3" Then
+        If providerExtraDataRecord.Data1 = Constants.ArizonaProviderProd AndAlso
+            serviceExtraDataRecord.Data1 = Constants.ArizonaApiProd Then
 
             cmbSelectState.SelectedIndex = 3
         End If
 
-        If providerExtraDataRecord.Data1 = "https://childcare.twc.texas.gov/KinderConnect" AndAlso
-            serviceExtraDataRecord.Data1 = "https://childcare.twc.texas.gov/vendorapi/api/v3" Then
+        If providerExtraDataRecord.Data1 = Constants.TexasProviderProd AndAlso
+            serviceExtraDataRecord.Data1 = Constants.TexasApiProd Then
 
             cmbSelectState.SelectedIndex = 4
         End If

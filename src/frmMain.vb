@@ -20,8 +20,8 @@ Friend NotInheritable Class frmMain
     ''' The 1900-01-01 values are only the starting dates for the date picker. After the first run,
     ''' the chosen range is kept and offered again for the rest of the session.
     ''' </summary>
-    Private _dateStart As New Date(1900, 1, 1)
-    Private _dateEnd As New Date(1900, 1, 1)
+    Private _dateStart As Date = Constants.NullDate
+    Private _dateEnd As Date = Constants.NullDate
 
     Private _countOfSchoolsToProcess As Integer
 
@@ -145,14 +145,14 @@ Friend NotInheritable Class frmMain
         StoredProcedures.GetKinderConnectPassword()
 
         ' Load Kinder Connect URL values
-        Dim excd As ExtrasDataRecord = LoadValueFromExtrasData(RecType.RECTYPE_KC_SERVICE_URL, "-3")
+        Dim excd As ExtrasDataRecord = LoadValueFromExtrasData(RecType.RECTYPE_KC_SERVICE_URL, SERVICE_URL_KEYVALUE)
         If Not String.IsNullOrEmpty(excd.Data1) Then
             If IsUrlValid(excd.Data1) Then
                 KinderConnectServiceUrl = excd.Data1
             End If
         End If
 
-        excd = LoadValueFromExtrasData(RecType.RECTYPE_KC_PROVIDER_URL, "-2")
+        excd = LoadValueFromExtrasData(RecType.RECTYPE_KC_PROVIDER_URL, PROVIDER_URL_KEYVALUE)
         If Not String.IsNullOrEmpty(excd.Data1) Then
             If IsUrlValid(excd.Data1) Then
                 KinderConnectProviderUrl = excd.Data1

@@ -128,17 +128,15 @@ Friend NotInheritable Class frmRegionsSchools
         Try
             Dim coll As Integer = Me.Grid1.CurrentCellAddress.X
             If _mode = KinderConnectShared.FrmRegionsSchoolsMode.ConfigureSchools Then
-                ' Indices 23 and 24 are positions in Grid1's column list, so adding, removing or
-                ' reordering designer columns changes which cells get skipped to the right.
-                If coll = 23 Then
+                If coll = colAsLoadedschoolProviderID.Index Then
                     SendKeys.Send("{Right 2}")
-                ElseIf coll = 24 Then
+                ElseIf coll = colPK.Index Then
                     SendKeys.Send("{Right 1}")
                 End If
             ElseIf _mode = KinderConnectShared.FrmRegionsSchoolsMode.ChooseSchools Then
-                If coll = 23 Then
+                If coll = colAsLoadedschoolProviderID.Index Then
                     SendKeys.Send("{Right 2}")
-                ElseIf coll = 24 Then
+                ElseIf coll = colPK.Index Then
                     SendKeys.Send("{Right 1}")
                 End If
             End If
