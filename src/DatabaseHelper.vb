@@ -40,7 +40,7 @@ Public NotInheritable Class DatabaseHelper
 
                 If verObj IsNot Nothing Then
                     Dim strVer As String = verObj.ToString()
-                    Dim verParts() As String = strVer.Split(CChar("."))
+                    Dim verParts() As String = strVer.Split("."c)
                     If verParts.Length = 3 Then strVer = strVer & ".0"
                     databaseVersion = New System.Version(strVer)
                 End If

@@ -196,7 +196,6 @@ Friend NotInheritable Class ExtraTracking
         Dim ex As Exception
         Try
             Using command = New SqlCommand()
-                Dim newEventLog As New DataSet
                 Using cn = New SqlConnection(dbConnectionString)
                     cn.Open()
                     command.Connection = cn

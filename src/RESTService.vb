@@ -132,9 +132,7 @@ Public Class RESTService
                 .Authorization = Await GetAuthenticateHeader()
             End With
             Dim responseMessage As HttpResponseMessage = Await httpClient.SendAsync(request)
-            Dim response As AgencyListResponse = Await Deserialize(Of AgencyListResponse)(responseMessage)
-
-            Return response
+            Return Await Deserialize(Of AgencyListResponse)(responseMessage)
         End Using
     End Function
 
@@ -162,13 +160,10 @@ Public Class RESTService
                 {"MiddleInitial", mInitial},
                 {"LastName", lName}
             }
-            Dim serializedParameterString = New JavaScriptSerializer().Serialize(dictionary)
-            request.Content = New StringContent(serializedParameterString, Encoding.UTF8, "application/json")
+            request.Content = New StringContent(New JavaScriptSerializer().Serialize(dictionary), Encoding.UTF8, "application/json")
 
             Dim responseMessage As HttpResponseMessage = Await httpClient.SendAsync(request)
-            Dim response As ChildIDResponse = Await Deserialize(Of ChildIDResponse)(responseMessage)
-
-            Return response
+            Return Await Deserialize(Of ChildIDResponse)(responseMessage)
         End Using
     End Function
 
@@ -180,7 +175,6 @@ Public Class RESTService
 
         Using httpClient As New HttpClient
             Dim request As New HttpRequestMessage(HttpMethod.Post, sURL)
-            Dim response As UploadAttendanceResponse
 
             With request.Headers
                 .Authorization = Await GetAuthenticateHeader()
@@ -188,9 +182,7 @@ Public Class RESTService
             request.Content = New StringContent(jsonToPost, Encoding.UTF8, "application/json")
 
             Dim responseMessage As HttpResponseMessage = Await httpClient.SendAsync(request)
-            response = Await Deserialize(Of UploadAttendanceResponse)(responseMessage)
-
-            Return response
+            Return Await Deserialize(Of UploadAttendanceResponse)(responseMessage)
         End Using
     End Function
 
@@ -204,10 +196,8 @@ Public Class RESTService
     ''' </summary>
     Private Async Function Deserialize(Of T)(response As HttpResponseMessage) As Task(Of T)
         Dim jsonResponse As String = Await response.Content.ReadAsStringAsync
-        Dim serializer = New JavaScriptSerializer()
-        Dim d = serializer.Deserialize(Of T)(Await response.Content.ReadAsStringAsync)
 
-        Return d
+        Return New JavaScriptSerializer().Deserialize(Of T)(jsonResponse)
     End Function
 
 #End Region

@@ -226,7 +226,7 @@ Friend Shared Function GetExtrasDataRecords(ByVal recordTypeFilter As RecType) A
 				For i As Integer = 0 To tbl.Rows.Count - 1
 				' All ExtraID 1 rows are fetched, and the record type is filtered here in the
 				' client.
-				If CInt(tbl.Rows(i)("RecordType").ToString) = CInt(recordTypeFilter) Then
+				If CInt(tbl.Rows(i)("RecordType").ToString) = recordTypeFilter Then
 					Dim extrasDataRecord As New ExtrasDataRecord()
 					extrasDataRecord.ExtrasDataId_Pk = CInt(tbl.Rows(i)("ExtraDataID").ToString)
 					extrasDataRecord.ExtraID = CByte(tbl.Rows(i)("ExtraID").ToString)
@@ -800,9 +800,9 @@ End Function
 ''' <summary>
 ''' Both bounds are inclusive, and the full Date values are compared, including any time part.
 ''' For example, a punch on the end date at 00:00 is in range, but the same date with a later
-''' time is not if endDate has no time part. The ByRef arguments are only read.
+''' time is not if endDate has no time part.
 ''' </summary>
-Private Shared Function DateInRange(ByRef targetDate As Date, ByRef startDate As Date, ByRef enddate As Date) As Boolean
+Private Shared Function DateInRange(targetDate As Date, startDate As Date, enddate As Date) As Boolean
 	If targetDate >= startDate AndAlso targetDate <= enddate Then
 		Return True
 	Else

@@ -229,7 +229,7 @@ Friend NotInheritable Class frmChild
         ' For change tracking in the database we don't want the checkbox manipulation to mark
         ' the IsConfirmed field as dirty so we set it's value back to false whenever we run across
         ' the grid's dirty indication. This way we only detect user typing into the textbox.
-        Dim child As KcPcChild = CType(Grid1.Rows(Grid1.CurrentRow.Index).DataBoundItem, KcPcChild)
+        Dim child As KcPcChild = CType(Grid1.CurrentRow.DataBoundItem, KcPcChild)
         child.IsConfirmed = False
         Grid1.Refresh()
     End Sub
@@ -564,7 +564,7 @@ Done:
         For Each k As String In extrasRecords.Keys
             agency = New KinderConnectAgency
             agency.AgencyId = CInt(extrasRecords(k).KeyValue)
-            agency.AgencyName = CStr(extrasRecords(k).Data2)
+            agency.AgencyName = extrasRecords(k).Data2
             agency.UserDefinedFieldId = CInt(extrasRecords(k).Data1)
             agency.UdfName = StoredProcedures.GetUdfNameForAgency(agency.UserDefinedFieldId)
             _agencyList.Add(agency)

@@ -172,10 +172,10 @@ Public Class frmKinderConnectUrls
     End Sub
     Private Sub SaveUrlExtraDataRecord(urlRecord As ExtrasDataRecord)
         If urlRecord IsNot Nothing Then
-            If urlRecord.RecordType = CInt(RecType.RECTYPE_KC_PROVIDER_URL) Then
+            If urlRecord.RecordType = RecType.RECTYPE_KC_PROVIDER_URL Then
                 urlRecord.Data1 = txtProviderUrl.Text
             End If
-            If urlRecord.RecordType = CInt(RecType.RECTYPE_KC_SERVICE_URL) Then
+            If urlRecord.RecordType = RecType.RECTYPE_KC_SERVICE_URL Then
                 urlRecord.Data1 = txtServiceUrl.Text
             End If
 
@@ -186,8 +186,7 @@ Public Class frmKinderConnectUrls
         Return txtProviderUrl.Text + "-" + txtServiceUrl.Text
     End Function
     Private Function IsDirty() As Boolean
-        Dim currentValue As String = GetDataStateString()
-        Return originalValue <> currentValue
+        Return originalValue <> GetDataStateString()
     End Function
 
     Private Sub cmbSelectState_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbSelectState.SelectedIndexChanged

@@ -101,8 +101,6 @@ Friend NotInheritable Class frmMain
             Return
         End If
 
-        Dim currentApp As Microsoft.VisualBasic.ApplicationServices.AssemblyInfo = My.Application.Info
-
         Try
             ZalnevelUserInfoInstance = StoredProcedures.GetUserInfo(_userId)
         Catch ex As Exception
@@ -124,7 +122,7 @@ Friend NotInheritable Class frmMain
         'insert tracking record
         Dim BAMID As Integer = ExtraTracking.GetBAMId(_schoolId, DatabaseHelper.GetConnectionString)
         Dim puName As String = ExtraTracking.GetZalnevelUserName(_userId, DatabaseHelper.GetConnectionString)
-        Dim ver As String = currentApp.Version.ToString()
+        Dim ver As String = My.Application.Info.Version.ToString()
         ' If the tracking record cannot be posted, the program shows the access message and
         ' closes.
         If Not ExtraTracking.PostExtraTrackingRecord(BAMID, 1, _schoolId, puName, "", "", ver) Then
@@ -623,8 +621,7 @@ Friend NotInheritable Class frmMain
             ' 950 x 640.
             maxSize.Width += 150
             maxSize.Height += 40
-            Dim parentForm As Form = Me
-            lockScreen = New LockSplash(parentForm, maxSize)
+            lockScreen = New LockSplash(Me, maxSize)
             lockScreen.ShowDialog(Me)
         End If
     End Sub

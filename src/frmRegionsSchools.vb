@@ -148,7 +148,7 @@ Friend NotInheritable Class frmRegionsSchools
     Private Sub Grid1_CellContentClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles Grid1.CellContentClick
         Dim isCheckBoxCell As Boolean = TypeOf Grid1.Columns(e.ColumnIndex) Is DataGridViewCheckBoxColumn
         If isCheckBoxCell Then
-            Dim name As String = DirectCast(Grid1.Columns(e.ColumnIndex), DataGridViewCheckBoxColumn).Name
+            Dim name As String = Grid1.Columns(e.ColumnIndex).Name
             If name = "colSelected" Then
                 ' Marking the cell dirty and ending the edit commits the checkbox at once;
                 ' otherwise the bound Selected value changes only when the cell loses focus, and
