@@ -1,8 +1,6 @@
 Imports Microsoft.VisualBasic.CompilerServices
 Imports System.Data.SqlClient
 
-Imports Zalnevel.ExtrasAttribute
-
 Friend NotInheritable Class ExtraTracking
     Public Sub New()
     End Sub

@@ -1,6 +1,4 @@
-Imports Zalnevel.LockScreenHelper.Encryption
 Imports System.Web.Script.Serialization
-Imports Zalnevel
 Imports System.Net.Http
 Imports System.Data.SqlClient
 Imports System.Linq

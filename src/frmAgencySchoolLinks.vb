@@ -1,5 +1,3 @@
-Imports Zalnevel.ExtrasAttribute
-
 Friend NotInheritable Class frmAgencySchoolLinks
 
 #Region "Local Data"

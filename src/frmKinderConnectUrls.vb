@@ -1,7 +1,5 @@
 Imports System.Net.Http
 Imports System.Web.Script.Serialization
-Imports Zalnevel.LockScreenHelper
-Imports KinderConnect.KinderConnectShared.Web
 Imports KinderConnect.KinderConnectShared
 
 ''' <summary>

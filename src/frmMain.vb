@@ -1,6 +1,5 @@
 Imports System.Configuration
 Imports System.Web.Script.Serialization
-Imports System.Windows.Forms.VisualStyles.VisualStyleElement
 Imports KinderConnect.KinderConnectShared
 Imports LockScreenHelper
 
