@@ -179,7 +179,7 @@ Friend NotInheritable Class frmMain
                 _countOfSchoolsToProcess = 0
                 Dim sText As String
                 Dim sOut As String
-                Dim crlf As String = ControlChars.NewLine & "    "
+                Dim newLineIndent As String = ControlChars.NewLine & "    "
 
                 For Each school As RegionSchool In RegionSchoolList
 
@@ -195,37 +195,37 @@ Friend NotInheritable Class frmMain
                         ' followed by 70 dashes. A blank line comes before every block after the
                         ' first.
                         sOut = sOut & "(" & _countOfSchoolsToProcess & ") " & New String("-"c, 70)
-                        sOut = sOut & crlf & school.SchoolName
+                        sOut = sOut & newLineIndent & school.SchoolName
 
                         If school.SchoolCode <> String.Empty Then
-                            sOut = sOut & crlf & "School Code: " & school.SchoolCode
+                            sOut = sOut & newLineIndent & "School Code: " & school.SchoolCode
                         End If
 
                         ' A school with provider ID 0 is still counted and shown, with "<missing>"
                         ' in place of the ID.
                         If school.SchoolProviderID = 0 Then
-                            sOut = sOut & crlf & "Provider ID: <missing>"
+                            sOut = sOut & newLineIndent & "Provider ID: <missing>"
                         Else
-                            sOut = sOut & crlf & "Provider ID: " & school.SchoolProviderID
+                            sOut = sOut & newLineIndent & "Provider ID: " & school.SchoolProviderID
                         End If
 
                         If school.Address1 <> String.Empty Then
-                            sOut = sOut & crlf & "Address: " & school.Address1
+                            sOut = sOut & newLineIndent & "Address: " & school.Address1
                         End If
 
                         sText = FormatPhoneNumber(school.AreaCode1, school.PhoneNumber1)
                         If sText <> String.Empty Then
-                            sOut = sOut & crlf & "Phone 1: " & sText
+                            sOut = sOut & newLineIndent & "Phone 1: " & sText
                         End If
 
                         sText = FormatPhoneNumber(school.AreaCode2, school.PhoneNumber2)
                         If sText <> String.Empty Then
-                            sOut = sOut & crlf & "Phone 2: " & sText
+                            sOut = sOut & newLineIndent & "Phone 2: " & sText
                         End If
 
                         sText = FormatPhoneNumber(school.AreaCodeFax, school.FaxNumber)
                         If sText <> String.Empty Then
-                            sOut = sOut & crlf & "Fax: " & sText
+                            sOut = sOut & newLineIndent & "Fax: " & sText
                         End If
 
                         txtInfo.Text &= sOut & ControlChars.NewLine
@@ -544,17 +544,17 @@ Friend NotInheritable Class frmMain
     ''' exist. The school-provider map is checked only when processing starts.
     ''' </summary>
     Private Sub EnableSelectSchools()
-        ' There must be at least one selected school
-        Dim c As Integer = 0
+        ' There must be at least one school with a provider ID
+        Dim schoolsWithProviderId As Integer = 0
         If RegionSchoolList IsNot Nothing Then
             For Each rs As RegionSchool In RegionSchoolList
                 If rs.SchoolProviderID > 0 Then
-                    c += 1
+                    schoolsWithProviderId += 1
                 End If
             Next
         End If
 
-        If c < 1 Then
+        If schoolsWithProviderId < 1 Then
             btnSelectSchool.Enabled = False
             Return
         End If

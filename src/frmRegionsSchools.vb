@@ -126,17 +126,17 @@ Friend NotInheritable Class frmRegionsSchools
     Private Sub Grid1_CurrentCellChanged(sender As Object, e As EventArgs) Handles Grid1.CurrentCellChanged
         If _isLoading OrElse _isClosing Then Return
         Try
-            Dim coll As Integer = Me.Grid1.CurrentCellAddress.X
+            Dim column As Integer = Me.Grid1.CurrentCellAddress.X
             If _mode = KinderConnectShared.FrmRegionsSchoolsMode.ConfigureSchools Then
-                If coll = colAsLoadedschoolProviderID.Index Then
+                If column = colAsLoadedschoolProviderID.Index Then
                     SendKeys.Send("{Right 2}")
-                ElseIf coll = colPK.Index Then
+                ElseIf column = colPK.Index Then
                     SendKeys.Send("{Right 1}")
                 End If
             ElseIf _mode = KinderConnectShared.FrmRegionsSchoolsMode.ChooseSchools Then
-                If coll = colAsLoadedschoolProviderID.Index Then
+                If column = colAsLoadedschoolProviderID.Index Then
                     SendKeys.Send("{Right 2}")
-                ElseIf coll = colPK.Index Then
+                ElseIf column = colPK.Index Then
                     SendKeys.Send("{Right 1}")
                 End If
             End If
@@ -177,8 +177,8 @@ Friend NotInheritable Class frmRegionsSchools
             Not (e.X > 27 And e.X < 41) AndAlso 'rows that are empty do not allow the drawing of the check box and so e.x is not between 28 and 40
             e.RowIndex > -1 Then
             Grid1.EndEdit()
-            Dim am As RegionSchool = DirectCast(Grid1.Rows(e.RowIndex).DataBoundItem, RegionSchool)
-            am.Selected = Not am.Selected
+            Dim school As RegionSchool = DirectCast(Grid1.Rows(e.RowIndex).DataBoundItem, RegionSchool)
+            school.Selected = Not school.Selected
             Grid1.Refresh()
             _isCheckingAll = False
             chkAll.Checked = AreAllSelected()
@@ -194,8 +194,8 @@ Friend NotInheritable Class frmRegionsSchools
             If e.KeyCode = Keys.Space Then
                 e.Handled = True 'this turns off the system "ding" for anything but a tab key in this instance
                 Grid1.EndEdit()
-                Dim am As RegionSchool = DirectCast(Grid1.CurrentRow.DataBoundItem, RegionSchool)
-                am.Selected = Not am.Selected
+                Dim school As RegionSchool = DirectCast(Grid1.CurrentRow.DataBoundItem, RegionSchool)
+                school.Selected = Not school.Selected
                 Grid1.Refresh()
                 _isCheckingAll = False
                 chkAll.Checked = AreAllSelected()
